@@ -1,0 +1,676 @@
+Imports System.IO
+Imports System.Threading
+Imports TextDecoder
+
+Namespace ChatClient
+Partial Public Class ChatForm
+    Inherits System.Windows.Forms.Form
+
+    Private Sub OpenChat_Click( _
+    ByVal sender As Object, _
+    ByVal e As System.EventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+
+        Dim unm As String
+        unm = tP.Name.ToString.Replace(StringDecoder.Decode("UABpAGMAVABhAGwAawBPAG4AbABpAG4AZQA="), "")
+        If tP.Enabled = True AndAlso unm.Trim.Length > 1 Then
+
+            If _isConnected = False Then
+                Dim msgH As MsgBoxResult = MsgBox(StringDecoder.Decode("WQBvAHUAIABhAHIAZQAgAE8AZgBmAGwAaQBuAGUALgANAAoAWQBvAHUAcgAgAG0AZQBzAHMAYQBnAGUAIAB0AG8AIAA=") _
+                 + unm + StringDecoder.Decode("IABjAGEAbgBuAG8AdAAgAGIAZQAgAHMAZQBuAHQALgA="), _
+                 MsgBoxStyle.OkOnly Or MsgBoxStyle.Information)
+                If msgH = MsgBoxResult.Ok Then Return
+            End If
+
+            If AppState.AppState.AllowOfflineMessages = True Then
+                If AppState.AppState.IsUserOnline(unm) = False Then
+                    Dim MsgBoxHandler As MsgBoxResult = MsgBox(unm + StringDecoder.Decode("IABpAHMAIABPAGYAZgBsAGkAbgBlAC4ADQAKAA==") + unm + StringDecoder.Decode _
+                     ("IAB3AGkAbABsACAAcgBlAGMAZQBpAHYAZQAgAHkAbwB1AHIAIABtAGUAcwBzAGEAZwBlACAAdABoAGUAIABuAGUAeAB0ACAAdABpAG0AZQAgAHcAaABlAHIAZQAgAGkAdAAgAHcAaQBs" + _
+                    "AGwAIABiAGUAIABvAG4AbABpAG4AZQAuAA0ACgBDAG8AbgB0AGkAbgB1AGUAIAA/AA=="), MsgBoxStyle.YesNo Or MsgBoxStyle.Information)
+
+                    If MsgBoxHandler = MsgBoxResult.No Then Return
+                End If
+
+                AddChatTab(unm, True)
+
+            Else
+
+                If AppState.AppState.IsUserOnline(unm) = False Then
+                    MsgBox(unm + StringDecoder.Decode("IABpAHMAIABPAGYAZgBsAGkAbgBlAC4A") + unm + StringDecoder.Decode("IABjAGEAbgBuAG8AdAAgAGIAZQAgAHMAZQBuAHQALgA="), MsgBoxStyle.OkOnly Or MsgBoxStyle.Information)
+                Else
+
+                    Call AddChatTab(unm, True)
+
+                End If
+
+            End If
+
+        End If
+    End Sub
+
+    Private Sub ShowTalkDownImage( _
+    ByVal sender As System.Object, _
+    ByVal e As System.Windows.Forms.MouseEventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+        tP.Image = Me.PicTalkDown.Image
+
+    End Sub
+
+    Private Sub ShowTalkImage( _
+    ByVal sender As System.Object, _
+    ByVal e As System.Windows.Forms.MouseEventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+        tP.Image = Me.PicTalk.Image
+
+
+    End Sub
+
+    Private Sub ShowDelFriendDownImage( _
+    ByVal sender As System.Object, _
+    ByVal e As System.Windows.Forms.MouseEventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+        tP.Image = Me.PicDelFriendDown.Image
+
+
+    End Sub
+
+    Private Sub ShowDelFriendImage( _
+    ByVal sender As System.Object, _
+    ByVal e As System.Windows.Forms.MouseEventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+        tP.Image = Me.PicDelFriend.Image
+
+
+    End Sub
+
+
+    Private Sub RemoveFriend_Click( _
+    ByVal sender As Object, _
+    ByVal e As System.EventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+        Dim unm As String
+        unm = tP.Name.ToString.Replace(StringDecoder.Decode(""), "")
+        If tP.Enabled = True AndAlso unm.Trim.Length > 1 Then
+
+            Dim MsgBoxHandler As MsgBoxResult = MsgBox(StringDecoder.Decode("RABvACAAeQBvAHUAIAByAGUAYQBsAHkAIAB3AGEAbgB0ACAAdABvACAAcgBlAG0AbwB2AGUAIAA=") _
+            + unm + StringDecoder.Decode("IABmAHIAbwBtACAAZgByAGkAZQBuAGQAcwAgAGwAaQBzAHQAIAA/AA==" _
+            ), MsgBoxStyle.YesNo Or MsgBoxStyle.Question)
+
+            If MsgBoxHandler = MsgBoxResult.No Then Return
+
+            Dim i As Integer = 0
+            Dim FrndXst As Boolean = False
+            Try
+
+                For i = 1 To UBound(AppState.AppState.Contacts)
+
+                    If AppState.AppState.Contacts(i).UserName = unm Then
+                        AppState.AppState.Contacts(i).IsDeleted = True
+                        Exit For
+                    End If
+
+                Next
+
+                AppState.AppState.RebuildFriends()
+                AppState.AppState.RefreshContacts()
+
+                If _isConnected = True Then
+                    SendCommand(AppState.AppState.ContactsCommand(), "", "")
+                End If
+
+            Catch ex As Exception
+
+            End Try
+
+        End If
+
+    End Sub
+    Private Sub SendFile_Click( _
+    ByVal sender As Object, _
+    ByVal e As System.EventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+        Dim unm As String
+        unm = tP.Name.ToString.Replace(StringDecoder.Decode(""), "")
+        If tP.Enabled = True AndAlso unm.Trim.Length > 1 Then
+
+            If _isConnected = False Then
+                Dim MsgBoxHandler As MsgBoxResult = MsgBox(StringDecoder.Decode(""), _
+                MsgBoxStyle.OkOnly Or MsgBoxStyle.Information)
+                If MsgBoxHandler = MsgBoxResult.Ok Then Return
+            End If
+
+            If AppState.AppState.IsUserOnline(unm) = False Then
+                Dim MsgBoxHandler As MsgBoxResult = MsgBox(unm + StringDecoder.Decode(""), _
+                MsgBoxStyle.OkOnly Or MsgBoxStyle.Information)
+
+                If MsgBoxHandler = MsgBoxResult.Ok Then Return
+            Else
+                Dim MsgBoxHandler As MsgBoxResult = MsgBox(StringDecoder.Decode("UwBlAG4AZAAgAGYAaQBsAGUAIAB0AG8AIAA=") + unm + StringDecoder.Decode("DQAKAEMAbwBuAHQAaQBuAHUAZQA/AA=="), _
+                MsgBoxStyle.YesNo Or MsgBoxStyle.Question)
+
+                If MsgBoxHandler = MsgBoxResult.No Then Return
+
+                Dim fname As String = ""
+                fname = unm
+                fname = fname.Replace(StringDecoder.Decode("KwA="), "")
+                fname = fname.Replace(StringDecoder.Decode("WwA="), "")
+                fname = fname.Replace(StringDecoder.Decode("XQA="), "")
+                fname = fname.Replace(StringDecoder.Decode("QAA="), "")
+                fname = fname.Replace(StringDecoder.Decode("CgA="), "")
+                fname = fname.Replace(StringDecoder.Decode("DQA="), "")
+
+                Dim openF As New OpenFileDialog
+                If openF.ShowDialog() = Windows.Forms.DialogResult.OK Then
+
+                    Dim c As String = openF.FileName
+                    Dim shortFs As New FileInfo(c)
+                    Dim sxname As String = c
+                    sxname = StrReverse(sxname)
+                    sxname = Mid(sxname, 1, sxname.IndexOf(StringDecoder.Decode("XAA=")))
+                    sxname = StrReverse(sxname)
+                    Dim sizeB As Long = shortFs.Length
+
+                    AppState.AppState.FilesToSendCount += 1
+                    ReDim Preserve AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount)
+                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount) = New ab.FileEntry
+                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).FileName = sxname
+                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).FullPath = c
+                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).FileSize = CStr(sizeB)
+                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).RecipientName = fname
+                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).SendRequest = True
+
+                End If
+
+            End If ' meme exist
+
+        End If ' length 
+    End Sub
+
+    Private Sub ShowUploadDownImage( _
+       ByVal sender As System.Object, _
+       ByVal e As System.Windows.Forms.MouseEventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+        tP.Image = Me.PicUploadDown.Image
+
+
+    End Sub
+
+    Private Sub ShowUploadImage( _
+       ByVal sender As System.Object, _
+       ByVal e As System.Windows.Forms.MouseEventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+        tP.Image = Me.PicUploadDef.Image
+
+
+    End Sub
+    Private Sub Whois_Click( _
+    ByVal sender As Object, _
+    ByVal e As System.EventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+        Dim unm As String
+        unm = CType(tP.Tag, String)
+        If tP.Enabled = True AndAlso unm.Trim.Length > 1 Then
+
+            If _isConnected = False Then
+                Dim msgH As MsgBoxResult = MsgBox(StringDecoder.Decode(""), _
+                 MsgBoxStyle.OkOnly Or MsgBoxStyle.Information)
+                If msgH = MsgBoxResult.Ok Then Return
+            End If
+
+            If AppState.AppState.IsUserOnline(unm) = False Then
+
+                MsgBox(unm + StringDecoder.Decode(""), _
+                MsgBoxStyle.OkOnly Or MsgBoxStyle.Information)
+                Return
+
+            End If
+
+        End If  ' enabled 
+
+        ReDim AppState.AppState.WhoisNames(0)
+        ReDim AppState.AppState.WhoisChannels(0)
+        ReDim AppState.AppState.WhoisServers(0)
+        AppState.AppState.WhoisPending = True
+
+        Windows.Forms.Cursor.Current = Cursors.WaitCursor
+
+        SendCommand(StringDecoder.Decode("VwBIAE8ASQBTACAA") & unm, "", "")
+
+    End Sub
+
+    Private Sub ShowFindDownImage( _
+    ByVal sender As System.Object, _
+    ByVal e As System.Windows.Forms.MouseEventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+        tP.Image = Me.PicFinddown.Image
+
+
+    End Sub
+
+    Private Sub ShowFindUpImage( _
+        ByVal sender As System.Object, _
+        ByVal e As System.Windows.Forms.MouseEventArgs)
+
+        Dim tP As PictureBox = DirectCast(sender, PictureBox)
+        tP.Image = Me.PicFindUp.Image
+
+
+    End Sub
+
+
+    Private Sub MenuItemPls1(ByVal un As String, Optional ByVal iscnx As Boolean = True)
+        Dim d1 As MenuItem = New MenuItem
+        d1.Text = un
+        d1.Enabled = iscnx
+
+        MenuItem11.MenuItems.Add(d1)
+        MenuItem11.Enabled = True
+        AddHandler d1.Click, AddressOf ClosePrivateTab_Click
+    End Sub
+
+
+    Private Sub ClosePrivateTab_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim clicked As MenuItem = CType(sender, MenuItem)
+
+        Dim i As Integer = 0
+        _selectedUserIndex += 1
+        For i = 1 To (TabC.TabPages.Count - 1)
+            If TabC.TabPages(i).Text = clicked.Text Then
+                TabC.TabPages(i).Name = StringDecoder.Decode("") & TabC.TabPages(i).Name & _selectedUserIndex
+                TabC.TabPages(i).Text = StringDecoder.Decode("") & TabC.TabPages(i).Text & _selectedUserIndex
+
+                Dim ivx As Integer = 0
+
+                For ivx = 1 To UBound(Me._friendLabels)
+                    If Me._friendLabels(ivx).Tag.ToString.ToLower = clicked.Text Then
+                        Me._friendLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _selectedUserIndex
+                        Me._friendLabels(ivx).Dispose()
+                    End If
+                Next
+
+                For ivx = 1 To UBound(Me._displayPanels)
+                    If Me._displayPanels(ivx).Name.ToLower = clicked.Text Then
+                        Me._displayPanels(ivx).Name = StringDecoder.Decode("") & Me._displayPanels(ivx).Name & _selectedUserIndex
+                        Me._displayPanels(ivx).Dispose()
+                        Exit For
+                    End If
+                Next
+
+                TabC.TabPages(i).Controls.Clear()
+                TabC.TabPages(i).Dispose()
+                Exit For
+            End If
+        Next
+
+        If MenuItem11.MenuItems.Count < 2 Then MenuItem11.Enabled = False
+        MenuItem11.MenuItems.Remove(clicked)
+        RemoveHandler clicked.Click, AddressOf ClosePrivateTab_Click
+        clicked = Nothing
+    End Sub
+
+
+    Private Sub MenuItemPls(ByVal un As String, Optional ByVal iscnx As Boolean = True)
+        Dim d1 As MenuItem = New MenuItem
+        d1.Text = un
+        d1.Enabled = iscnx
+
+        MenuItem9.MenuItems.Add(d1)
+        MenuItem9.Enabled = True
+        AddHandler d1.Click, AddressOf LeaveChannel_Click
+    End Sub
+
+    Private Sub LeaveChannel_Click(ByVal sender As Object, ByVal e As EventArgs)
+
+        Dim Slc As MenuItem = CType(sender, MenuItem)
+        SendCommand(StringDecoder.Decode("UABBAFIAVAAgAA==") & Slc.Text, "", "")
+
+        Dim i As Integer = 0
+        _selectedUserIndex = _selectedUserIndex + 1
+
+        Try
+
+            For i = 1 To (TabC.TabPages.Count - 1)
+
+                If TabC.TabPages(i).Text = Slc.Text Then
+                    TabC.TabPages(i).Name = StringDecoder.Decode("") & TabC.TabPages(i).Name & _selectedUserIndex
+                    TabC.TabPages(i).Text = StringDecoder.Decode("") & TabC.TabPages(i).Text & _selectedUserIndex
+                    Dim ivx As Integer = 0
+                    For ivx = 1 To UBound(Me._friendLabels)
+                        If Me._friendLabels(ivx).Tag.ToString.ToLower = Slc.Text Then
+                            Me._friendLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _selectedUserIndex
+                            Me._friendLabels(ivx).Dispose()
+                        End If
+                    Next
+
+                    For ivx = 1 To UBound(Me._displayPanels)
+                        If Me._displayPanels(ivx).Name.ToLower = Slc.Text Then
+                            Me._displayPanels(ivx).Name = StringDecoder.Decode("") & Me._displayPanels(ivx).Name & _selectedUserIndex
+                            Me._displayPanels(ivx).Dispose()
+                            Exit For
+                        End If
+                    Next
+
+                    TabC.TabPages(i).Controls.Clear()
+                    TabC.TabPages(i).Dispose()
+                    Exit For
+                End If
+
+            Next
+
+            If MenuItem9.MenuItems.Count < 2 Then MenuItem9.Enabled = False
+            MenuItem9.MenuItems.Remove(Slc)
+
+            RemoveHandler Slc.Click, AddressOf LeaveChannel_Click
+            Slc = Nothing
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
+        Dim mnu5 As String = ""
+        mnu5 = TabC.TabPages(TabC.SelectedIndex).Name
+        _isBusy = True
+        SendCommand(StringDecoder.Decode("TgBBAE0ARQBTACAA") & mnu5, "", "")
+    End Sub
+
+    Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
+        Me.Close()
+
+    End Sub
+
+    Private Sub ChatForm_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+
+        Dim msgH As MsgBoxResult = MsgBox(StringDecoder.Decode("RABvACAAeQBvAHUAIAByAGUAYQBsAHkAIAB3AGEAbgB0ACAAdABvACAAZQB4AGkAdAA/AA=="), _
+        MsgBoxStyle.YesNo Or MsgBoxStyle.Question)
+        If msgH = MsgBoxResult.No Then e.Cancel = True : Return
+
+
+        Dim i As Integer = 0
+        For i = 1 To UBound(AppState.AppState.FilesToSend)
+
+            AppState.AppState.FilesToSend(i).IsClosed = True
+            AppState.AppState.FilesToSend(i) = Nothing
+
+        Next
+
+        ReDim AppState.AppState.FilesToSend(0)
+
+        For i = 1 To UBound(AppState.AppState.FilesReceived)
+            AppState.AppState.FilesReceived(i).IsClosed = True
+            AppState.AppState.FilesReceived(i) = Nothing
+
+        Next
+
+        ReDim AppState.AppState.FilesReceived(0)
+
+        If _isConnected = True Then SendCommand(StringDecoder.Decode("UQBVAEkAVAA="), "", "")
+        If AppState.AppState.LastUserName.Trim.Length > 0 And AppState.AppState.RememberUser = True Then _
+        AppState.AppState.SettingsFile.SaveOnDispose = True
+
+        AppState.AppState.SettingsFile.Dispose()
+        Application.Exit()
+
+    End Sub
+
+    Private Sub ChatForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.MinimizeBox = False
+
+        Me._spinnerFrames(0) = New PictureBox
+        Me._spinnerFrames(0).Image = Me.PicnewMessage.Image
+        Me._spinnerFrames(1) = New PictureBox
+        Me._spinnerFrames(1).Image = Me.PicnewMessage2.Image
+        Me._spinnerFrames(2) = New PictureBox
+        Me._spinnerFrames(2).Image = Me.PicnewMessage3.Image
+
+        Me.PicnewMessage.Image = Me.PicnewMessage2.Image
+
+        Try
+            AppState.AppState.LoadSettings()
+
+        Catch ex As Exception
+
+        End Try
+
+        AppState.AppState.LoadFriends()
+        AppState.AppState.RefreshContacts()
+
+        Me.MenuItem3.Enabled = False
+
+
+    End Sub
+
+    Private Sub ChatForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+        LayoutControls()
+
+
+    End Sub
+
+
+    Private Sub TimerStartConn_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerStartConn.Tick
+
+        Me.TimerStartConn.Enabled = False
+
+        If Me._receiveThreadStart Is Nothing Then
+            Me._receiveThreadStart = New ThreadStart(AddressOf Connect)
+        Else
+            Me._receiveThread.Abort() : Me._receiveThread = Nothing : Me._receiveThreadStart = Nothing
+            Me._receiveThreadStart = New ThreadStart(AddressOf Connect)
+        End If
+
+        Me._receiveThread = New Thread(Me._receiveThreadStart)
+        Me._receiveThread.IsBackground = True
+        Me._receiveThread.Start()
+
+    End Sub
+
+    Private Sub TimerEvents_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerEvents.Tick
+
+        Select Case AppState.AppState.PendingEvent
+
+            Case 1
+                Disconnect()
+                AppState.AppState.PendingEvent = 0
+
+            Case 2
+                If Me.TimerWatchUsers.Enabled = False Then Me.TimerWatchUsers.Enabled = True
+                AppState.AppState.PendingEvent = 0
+            Case 3
+                AppState.AppState.PendingEvent = 0
+                Dim i As Integer = 0
+                For i = 1 To (TabC.TabPages.Count - 1)
+                    If TabC.TabPages(i).Text.StartsWith(StringDecoder.Decode("IwA=")) Then
+                        SendCommand(StringDecoder.Decode("") + Me.TabC.TabPages(i).Text, "", "")
+                    End If
+                Next
+
+            Case 4
+                If Me.TimerWatchUsers.Enabled = False Then Me.TimerWatchUsers.Enabled = True
+
+        End Select
+
+        ' loop thrue all oor progress bar 
+        Dim d4 As Integer = 0
+
+        Try
+
+            If AppState.AppState.FilesReceivedCount > 0 Then
+                For d4 = 1 To UBound(AppState.AppState.FilesReceived)
+
+                    Dim SentBytes As Long = 0
+                    Dim FileSisz As Long = 0
+                    Dim ValueProg As Long = 0
+                    SentBytes = AppState.AppState.FilesReceived(d4).TransferredBytes
+                    FileSisz = CType(AppState.AppState.FilesReceived(d4).FileSize, Long)
+                    ValueProg = (SentBytes / FileSisz) * 100
+
+                    If ValueProg >= 100 Then
+                        _transferLinkLabels(d4).Tag = AppState.AppState.FilesReceived(d4).SavedPath
+                        Me._transferLinkLabels(d4).Visible = True
+                        Me._transferLinkLabels(d4).BringToFront()
+                    Else
+                        _progressLabels(d4).Text = ValueProg.ToString & StringDecoder.Decode("JQA=")
+                    End If
+                    _progressBars(d4).Value = ValueProg
+
+                Next
+            End If
+
+        Catch ex As Exception
+
+        End Try
+
+        If AppState.AppState.FilesToSendCount > 0 Then
+            Try
+
+                For d4 = 1 To UBound(AppState.AppState.FilesToSend)
+                    If AppState.AppState.FilesToSend(d4).RequestSent = True Then
+
+
+                        AppState.AppState.FilesToSend(d4).RequestSent = False
+                        Dim a1 As String = ""
+                        a1 = StringDecoder.Decode("UABSAEkAVgBNAFMARwAgAA==") & AppState.AppState.FilesToSend(d4).RecipientName & StringDecoder.Decode("IAA6AAEARABDAEMAIABTAEUATgBEACAA") + _
+                        AppState.AppState.FilesToSend(d4).FileName & StringDecoder.Decode("IAA=") _
+                        & AppState.AppState.AddressToNumber(AppState.AppState.FilesToSend(d4).LocalAddress) & StringDecoder.Decode("IAA=") & AppState.AppState.FilesToSend(d4).Port & _
+                        StringDecoder.Decode("IAA=") & AppState.AppState.FilesToSend(d4).FileSize & StringDecoder.Decode("AQA=")
+                        SendCommand(a1, "", "")
+
+                        AddMessage(AppState.AppState.FilesToSend(d4).RecipientName, AppState.AppState.FilesToSend(d4).FileName)
+
+                    End If
+                Next
+
+            Catch ex As Exception
+
+            End Try
+
+            Try
+
+                For d4 = 1 To UBound(AppState.AppState.FilesToSend)
+
+                    Dim rculd As Long = 0
+                    Dim scxv As Long = 0
+                    Dim vlnotr As Long = 0
+
+                    rculd = AppState.AppState.FilesToSend(d4).SentBytes
+                    scxv = CType(AppState.AppState.FilesToSend(d4).FileSize, Long)
+                    vlnotr = (rculd / scxv) * 100
+                    _downloadNameLabels(d4).Text = vlnotr.ToString & StringDecoder.Decode("JQA=")
+                    _downloadProgressBars(d4).Value = vlnotr
+
+                Next
+
+            Catch ex As Exception
+
+            End Try
+        End If
+
+
+        UpdateNewMessageIndicator()
+
+    End Sub
+
+    Private Sub MenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem10.Click
+
+        Dim styls As New IrcOptions.OptionsForm()
+        styls.Show()
+
+    End Sub
+
+    Private Sub TabC_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabC.SelectedIndexChanged
+        Dim mnu5 As String
+        Try
+            mnu5 = TabC.TabPages(TabC.SelectedIndex).Name
+
+            Select Case mnu5
+                Case StringDecoder.Decode("UwBlAHIAdgBFAEUAQQAxADMANgA2ADcAOAA4ADEANAA=")
+                    MenuItem5.Enabled = False
+                    MenuItem3.Enabled = False
+                    MenuItem5.Text = StringDecoder.Decode("")
+                    Exit Try
+                Case StringDecoder.Decode("")
+                    MenuItem5.Enabled = False
+                    MenuItem3.Enabled = False
+                    MenuItem5.Text = StringDecoder.Decode("")
+                    Exit Try
+                Case StringDecoder.Decode("RABvAHcAbgBFAEUAQQAxADMANgA2ADcAOAA4ADEAMQA=")
+                    MenuItem5.Enabled = False
+                    MenuItem3.Enabled = False
+                    MenuItem5.Text = StringDecoder.Decode("")
+                    Exit Try
+                Case StringDecoder.Decode("")
+                    MenuItem5.Enabled = False
+                    MenuItem3.Enabled = False
+                    MenuItem5.Text = StringDecoder.Decode("")
+                    Exit Try
+            End Select
+
+            Select Case mnu5.IndexOf(StringDecoder.Decode(""))
+                Case Is > 0
+                    MenuItem5.Enabled = False
+                    MenuItem3.Enabled = False
+                    MenuItem5.Text = StringDecoder.Decode("")
+                    Exit Try
+            End Select
+            If _isConnected = True Then
+                MenuItem5.Enabled = True : MenuItem3.Enabled = True
+
+                If mnu5.Substring(0, 1) = StringDecoder.Decode("IwA=") Then
+                    MenuItem5.Enabled = True
+                    MenuItem5.Text = StringDecoder.Decode("TABpAHMAdAAgAA==") & mnu5 & StringDecoder.Decode("IABVAHMAZQByAHMA")
+                Else
+                    MenuItem5.Enabled = False
+                    MenuItem5.Text = StringDecoder.Decode("")
+                End If
+            End If
+        Catch ex As Exception
+
+        End Try
+
+        UpdateNewMessageIndicator()
+
+    End Sub
+
+    Private Sub TimerWatchUsers_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerWatchUsers.Tick
+
+        If AppState.AppState.WatchStatus = StringDecoder.Decode("SQBTAE8ATgA=") Then
+            Me.TimerWatchUsers.Interval = CType(15000, Integer)
+            SendLine(AppState.AppState.ContactsCommand())
+        Else
+            AppState.AppState.RefreshContacts()
+            Me.TimerWatchUsers.Enabled = False
+
+        End If
+
+    End Sub
+
+    Private Sub MenuItem13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem13.Click
+        Dim ncn As String = ""
+        ncn = MenuItem13.Text.Replace(StringDecoder.Decode("VABhAGwAawAgAHQAbwAgAA=="), "")
+        ncn = ncn.Replace(StringDecoder.Decode("KwA="), "")
+        ncn = ncn.Replace(StringDecoder.Decode("WwA="), "")
+        ncn = ncn.Replace(StringDecoder.Decode("XQA="), "")
+        ncn = ncn.Replace(StringDecoder.Decode("QAA="), "")
+        ncn = ncn.Replace(StringDecoder.Decode("CgA="), "")
+        ncn = ncn.Replace(StringDecoder.Decode("DQA="), "")
+
+        If ncn.Trim.Length > 1 Then
+
+            AddChatTab(ncn, True)
+        End If
+
+
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,276 @@
+Namespace ChatClient
+Partial Public Class ChatForm
+    Inherits System.Windows.Forms.Form
+
+    Private Sub AddFileToSend(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem14.Click
+        Dim tmpSourceFile As String = ""
+        Dim tStr As String = MenuItem14.Text.Replace(StringDecoder.Decode("UwBlAG4AZAAgAEYAaQBsAGUAIAB0AG8AIAA="), "")
+        tStr = tStr.Replace(StringDecoder.Decode("KwA="), "")
+        tStr = tStr.Replace(StringDecoder.Decode("WwA="), "")
+        tStr = tStr.Replace(StringDecoder.Decode("XQA="), "")
+        tStr = tStr.Replace(StringDecoder.Decode("QAA="), "")
+        tStr = tStr.Replace(StringDecoder.Decode("CgA="), "")
+        tStr = tStr.Replace(StringDecoder.Decode("DQA="), "")
+        Dim ofd As New System.Windows.Forms.OpenFileDialog
+        If ofd.ShowDialog = Windows.Forms.DialogResult.OK Then
+            tmpSourceFile = ofd.FileName
+            Dim sFileStr As String = tmpSourceFile
+            sFileStr = StrReverse(sFileStr)
+            sFileStr = Mid(sFileStr, 1, sFileStr.IndexOf(StringDecoder.Decode("XAA=")))
+            sFileStr = StrReverse(sFileStr)
+            Dim fi As New System.IO.FileInfo(tmpSourceFile)
+            Dim fSize As Long = fi.Length
+            AppState.oFileSQ += 1
+            ReDim Preserve AppState.oFileSendQueue(AppState.oFileSQ)
+            AppState.oFileSendQueue(AppState.oFileSQ) = New FileEntry
+            AppState.oFileSendQueue(AppState.oFileSQ).fileName = sFileStr
+            AppState.oFileSendQueue(AppState.oFileSQ).Sourcefile = tmpSourceFile
+            AppState.oFileSendQueue(AppState.oFileSQ).fileSize = fSize
+            AppState.oFileSendQueue(AppState.oFileSQ).sendTo = tStr
+            AppState.oFileSendQueue(AppState.oFileSQ).SendRequest = True
+            ofd.Dispose()
+        End If
+    End Sub
+    Private Sub HandleFriendMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
+        Dim tFName As String
+        If MenuItem16.Text.Substring(0, 3) = StringDecoder.Decode("QQBkAGQA") Then
+            Dim itf As Integer = UBound(AppState.oFriends) + 1
+            ReDim Preserve AppState.oFriends(itf)
+            tFName = MenuItem16.Text.Replace(StringDecoder.Decode("QQBkAGQAIAA="), "").Replace(StringDecoder.Decode("IAB0AG8AIABGAHIAaQBlAG4AZABzAA=="), "")
+            tFName = tFName.Replace(StringDecoder.Decode("KwA="), "")
+            tFName = tFName.Replace(StringDecoder.Decode("WwA="), "")
+            tFName = tFName.Replace(StringDecoder.Decode("XQA="), "")
+            tFName = tFName.Replace(StringDecoder.Decode("QAA="), "")
+            tFName = tFName.Replace(StringDecoder.Decode("CgA="), "")
+            tFName = tFName.Replace(StringDecoder.Decode("DQA="), "")
+            AppState.oFriends(itf).fName = tFName
+            MenuItem16.Text = StringDecoder.Decode("UgBlAG0AbwB2AGUAIAA=") + tFName + StringDecoder.Decode("IABmAHIAbwBtACAARgByAGkAZQBuAGQAcwA=")
+
+
+            AppState.UpdAddressBook()
+            SendCommand(AppState.GetFriendsList(), "", "")
+        Else
+            Dim ubou As Integer
+            Dim tFriend As String = ""
+            tFriend = MenuItem16.Text.Replace(StringDecoder.Decode("UgBlAG0AbwB2AGUAIAA="), "").Replace(StringDecoder.Decode("IABmAHIAbwBtACAARgByAGkAZQBuAGQAcwA="), "")
+            tFriend = tFriend.Replace(StringDecoder.Decode("KwA="), "")
+            tFriend = tFriend.Replace(StringDecoder.Decode("WwA="), "")
+            tFriend = tFriend.Replace(StringDecoder.Decode("XQA="), "")
+            tFriend = tFriend.Replace(StringDecoder.Decode("QAA="), "")
+            tFriend = tFriend.Replace(StringDecoder.Decode("CgA="), "")
+            tFriend = tFriend.Replace(StringDecoder.Decode("DQA="), "")
+
+            ubou = 0
+
+            Dim tFound As Boolean = False
+            Try
+                For ubou = 1 To UBound(AppState.oFriends)
+                    If AppState.oFriends(ubou).fName = tFriend Then
+                        AppState.oFriends(ubou).oUserRemove = True
+                        Exit For
+                    End If
+                Next
+                MenuItem16.Text = StringDecoder.Decode("QQBkAGQAIAA=") + tFriend + StringDecoder.Decode("IAB0AG8AIABGAHIAaQBlAG4AZABzAA==")
+                AppState.UpdAddressBook()
+                AppState.CreateFriendsMenu()
+                SendCommand(AppState.GetFriendsList(), "", "")
+            Catch ex As Exception
+            End Try
+        End If
+    End Sub
+
+    Private Sub LayoutControls()
+        Dim rPos As Integer
+        Dim i As Integer
+        rPos = 0
+        Try
+            If InputKeyboard.Enabled Then
+                rPos = InputKeyboard.Bounds.Height
+            Else
+                rPos = 0
+            End If
+            TabC.Top = 0
+            TabC.Left = 0
+            TabC.Width = Me.ClientRectangle.Width
+            TabC.Height = (Me.ClientRectangle.Height - (TxtSend.Height + 2) - rPos)
+            txtDisplay.Left = 0
+            txtDisplay.Top = 0
+
+            txtDisplay.Left = 0
+            TxtSend.Left = 0
+            TxtSend.Top = TabC.Height + 1
+            txtDisplay.Width = TabC.ClientRectangle.Width
+            txtDisplay.Height = TabC.Height - 24
+            TxtSend.Width = TabC.Width
+        Catch ex As Exception
+        End Try
+        i = 1
+        For i = 1 To UBound(_displayPanels)
+            Try
+                _displayPanels(i).Width = txtDisplay.Width
+                _displayPanels(i).Height = txtDisplay.Height
+            Catch myex As Exception : End Try
+        Next
+
+        Try
+            For i = 1 To AppState.oTabChannelCount
+                AppState.oChannels(i).MyChannelHeight = txtDisplay.Height
+                AppState.oChannels(i).MyChannelWidth = txtDisplay.Width
+                AppState.oChannels(i).setChildSize()
+            Next
+        Catch myex As Exception : End Try
+        Try
+            DCCPanel.Width = txtDisplay.Width
+            DCCPanel.Height = txtDisplay.Height
+        Catch myex As Exception : End Try
+        Try
+            DCCPanelSend.Width = txtDisplay.Width
+            DCCPanelSend.Height = txtDisplay.Height
+        Catch myex As Exception : End Try
+        Try
+            FriendsPanelMain.Width = txtDisplay.Width
+            FriendsPanelMain.Height = txtDisplay.Height
+            LblStatus.Left = txtDisplay.Width - (LblStatus.Width + 25)
+        Catch myex As Exception : End Try
+    End Sub
+    Private Sub OnFormResize(ByVal sender As Object, ByVal e As System.EventArgs) Handles InputKeyboard.EnabledChanged
+        LayoutControls()
+    End Sub
+    Private Sub OnOpenSettingsForm(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
+        Dim showSettings As New RoomSearchForm
+        showSettings.Show()
+    End Sub
+
+    Private Sub UpdateMenuState(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem1.Popup
+        Dim TabCount As Integer = 0
+        Dim i As Integer = 0
+        Dim IsFound As Boolean = False
+        i = 0
+        i = TabC.SelectedIndex
+        Try
+            If TabC.TabPages(i).Text.Substring(0, 1) <> StringDecoder.Decode("IwA=") Then
+                MenuItem19.MenuItems.Item(0).Enabled = False
+                MenuItem19.MenuItems.Item(1).Enabled = False
+                Exit Sub
+            End If
+
+        Catch ex As Exception
+        End Try
+        For TabCount = LBound(AppState.oClients) To UBound(AppState.oClients)
+            Try
+                If AppState.oClients(TabCount).oID = TabC.TabPages(i).Text Then
+                    IsFound = True
+                    Exit For
+                End If
+            Catch ex As Exception
+            End Try
+        Next
+        If IsFound Then
+            MenuItem19.MenuItems.Item(0).Enabled = False
+            MenuItem19.MenuItems.Item(1).Enabled = True
+        Else
+            MenuItem19.MenuItems.Item(0).Enabled = True
+            MenuItem19.MenuItems.Item(1).Enabled = False
+        End If
+    End Sub
+
+    Private Sub OnShowMessagesForm(ByVal sender As Object, ByVal e As System.EventArgs) Handles PicnewMessage.Click
+        SendLine(StringDecoder.Decode("TQBFAE0ATwBTAEUAUgBWACAATABJAFMAVAAgAE4ARQBXAA=="))
+        Dim f As New App.Forms.MessagesForm
+        f.Show()
+    End Sub
+
+    Private Sub OnShowMessagesChecked(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem20.Click
+        If (AppState.oClientIsAway = False) Then
+            MsgBox(StringDecoder.Decode("UwBlAHIAdgBlAHIAIABkAG8AZQBzACAAbgBvAHQAIABzAHUAcABwAG8AcgB0ACAAbwBmAGYAbABpAG4AZQAgAG0AZQBzAHMAYQBnAGUAcwA="), MsgBoxStyle.Information)
+        Else
+            Dim f As New App.Forms.MessagesForm
+            f.Show()
+        End If
+    End Sub
+    Private Sub OnSpinnerTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles inComingOfflineMessage.Tick
+        Try
+            If PicnewMessage.Tag = "" Then
+                If _lastWidth = 0 Then _lastWidth = 1
+                _lastHeight += _lastWidth
+                If _lastHeight > UBound(_spinnerFrames) Then
+                    _lastHeight = UBound(_spinnerFrames)
+                    _lastWidth = -1
+                ElseIf _lastHeight < 0 Then
+                    _lastHeight = 0
+                    _lastWidth = 1
+                End If
+                PicnewMessage.Image = _spinnerFrames(_lastHeight).Image
+                Application.DoEvents()
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Public Sub UpdateNewMessageIndicator()
+        Try
+            If TabC.TabPages(TabC.SelectedIndex).Name = "" And PicnewMessage.Tag = "" Then
+                PicnewMessage.Visible = True
+            Else
+                PicnewMessage.Visible = False
+            End If
+        Catch ex As Exception
+        End Try
+    End Sub
+    Public Sub ShowChatNotification(ByVal NickName As String, ByVal Msg As String)
+        If Me.Visible = False Then
+            Dim f As New App.Notifications.NotificationBuilder
+            f.Value = NickName
+            f.Name = Msg
+            f.Caption = NickName & StringDecoder.Decode("IABpAHMAIAA=") + Msg
+            f.Url = AppState.TmpGetUserString() & ""
+            f.Show = True
+        End If
+    End Sub
+    Private Sub OnHideAndLaunch(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem22.Click
+        Me.Visible = False
+        Dim hWnd As IntPtr
+        hWnd = LoadIcon(GetModuleHandle(Nothing), StringDecoder.Decode("IwAzADIANQAxADIA"))
+        AppState.SystemTrayService.setTicon(hWnd)
+    End Sub
+    Public Sub OnRestoreWindow(ByVal sender As Object, ByVal e As System.EventArgs)
+        Me.Visible = True
+        AppState.SystemTrayService.remove()
+    End Sub
+    Private Sub AddChatTab(ByVal cName As String, ByVal txt As String, ByVal [ctype] As Integer)
+        Dim i As Integer
+        AppState.oTabChannelCount = UBound(AppState.oChannels) + 1
+        ReDim Preserve AppState.oChannels(AppState.oTabChannelCount)
+        AppState.oChannels(AppState.oTabChannelCount) = New ChatPanel
+        Dim shTab As New TabPage
+        TabC.TabPages.Add(shTab)
+        TabC.TabPages(TabC.TabPages.Count - 1).Show()
+        TabC.SelectedIndex = TabC.TabPages.Count - 1
+        shTab.Name = StringDecoder.Decode("") + AppState.oTabChannelCount.ToString
+        shTab.Text = cName
+        shTab.Controls.Add(AppState.oChannels(AppState.oTabChannelCount))
+        AppState.oChannels(AppState.oTabChannelCount).MyChannelHeight = txtDisplay.Height
+        AppState.oChannels(AppState.oTabChannelCount).MyChannelWidth = txtDisplay.Width
+        AppState.oChannels(AppState.oTabChannelCount).Left = 0
+        AppState.oChannels(AppState.oTabChannelCount).Top = 0
+        AppState.oChannels(AppState.oTabChannelCount).Visible = True
+        AppState.oChannels(AppState.oTabChannelCount).MakeChannel()
+        MoveDccPanelToTab(StringDecoder.Decode(""), DCCPanelSend, StringDecoder.Decode(""))
+        MoveDccPanelToTab(StringDecoder.Decode("RABvAHcAbgBFAEUAQQAxADMANgA2ADcAOAA4ADEAMQA="), DCCPanel, StringDecoder.Decode(""))
+        For i = 0 To TabC.TabPages.Count - 1
+            If TabC.TabPages(i).Name = StringDecoder.Decode("") + AppState.oTabChannelCount.ToString Then
+                TabC.SelectedIndex = i
+                MenuItem3.Enabled = False
+            End If
+        Next
+        AppState.oChannels(AppState.oTabChannelCount).oMySendCallback = txt
+        AppState.oChannels(AppState.oTabChannelCount).oMySendCallbackIconIdx = [ctype]
+        AppState.oChannels(AppState.oTabChannelCount).oMyStoredName = cName
+        AppState.oChannels(AppState.oTabChannelCount).myMainForm = AppState.MainForm
+        AppState.oChannels(AppState.oTabChannelCount).isProgramLoaded = True
+    End Sub
+
+End Class
+
+End Namespace
