@@ -10,7 +10,7 @@ Public Class RoomSearchForm
             TextNums.Text = ""
         Else
             Cursor.Current = Cursors.WaitCursor
-            ClientSession.MenuItem17.Enabled = False
+            My.Forms.ChatForm.MenuItem17.Enabled = False
             AppState.AppState.vd = New String(0) {}
             AppState.AppState.ve = New String(0) {}
             AppState.AppState.vf = New String(0) {}
@@ -23,9 +23,9 @@ Public Class RoomSearchForm
                     Case 1
                         selstr = StringDecoder.da("PAA=")
                 End Select
-                ClientSession.ms(StringDecoder.da("TABJAFMAVAAgAA==") & selstr & TextNums.Text, "", "")
+                My.Forms.ChatForm.DisplayServerLine(StringDecoder.da("TABJAFMAVAAgAA==") & selstr & TextNums.Text, "", "")
             Else
-                ClientSession.ms(StringDecoder.da("TABJAFMAVAAgACoA") & RoomParams.Text & StringDecoder.da("KgA="), "", "")
+                My.Forms.ChatForm.DisplayServerLine(StringDecoder.da("TABJAFMAVAAgACoA") & RoomParams.Text & StringDecoder.da("KgA="), "", "")
             End If
             Close()
         End If

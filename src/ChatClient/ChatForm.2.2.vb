@@ -18,8 +18,8 @@ Partial Public Class ChatForm
             _connection = New System.Net.Sockets.TcpClient(AppState.AppState.VServerIP, AppState.AppState.VServerPort)
 
 
-            ReDim _buffer(_connection.ReceiveBufferSize)
-            _connection.GetStream.BeginRead(_buffer, 0, _connection.ReceiveBufferSize, AddressOf OnDataReceived, Nothing)
+            ReDim _receiveBuffer(_connection.ReceiveBufferSize)
+            _connection.GetStream.BeginRead(_receiveBuffer, 0, _connection.ReceiveBufferSize, AddressOf OnDataReceived, Nothing)
 
 
             tmpText = TextDecoder.StringDecoder.passWord_64("YQA=")
@@ -31,7 +31,7 @@ Partial Public Class ChatForm
 
         Catch ex As Exception
 
-            AppendChatLine(ex.Message, "")
+            PostToChannel(ex.Message, "")
             AppState.AppState.VConnStatus = 1
 
         End Try
@@ -45,11 +45,11 @@ Partial Public Class ChatForm
 
     Public Property IsConnected() As Boolean
         Get
-            Return _isUploading
+            Return _isLoggedIn
         End Get
         Set(ByVal Value As Boolean)
-            _isUploading = Value
-            If _isUploading Then
+            _isLoggedIn = Value
+            If _isLoggedIn Then
                 OnConnected()
             Else
                 MenuItem2.Enabled = True
@@ -80,8 +80,8 @@ Partial Public Class ChatForm
                 Exit Sub
             End If
 
-            Call ProcessReceivedBytes(_buffer, 0, num)
-            _connection.GetStream.BeginRead(_buffer, 0, _connection.ReceiveBufferSize, AddressOf OnDataReceived, Nothing)
+            Call ProcessReceivedBytes(_receiveBuffer, 0, num)
+            _connection.GetStream.BeginRead(_receiveBuffer, 0, _connection.ReceiveBufferSize, AddressOf OnDataReceived, Nothing)
 
         Catch ex As Exception
 
@@ -104,7 +104,7 @@ Partial Public Class ChatForm
         IsConnected = False
         _isConnected = False
 
-        AppendChatLine(TextDecoder.StringDecoder.passWord_64("KgBlXHjTBPVPMTsLleVrHH1LstUeJVMXTcP2CVZHXDDfZRcRIsNrXB=="), "")
+        PostToChannel(TextDecoder.StringDecoder.passWord_64("KgBlXHjTBPVPMTsLleVrHH1LstUeJVMXTcP2CVZHXDDfZRcRIsNrXB=="), "")
         MenuItem2.Text = TextDecoder.StringDecoder.passWord_64("")
         LblStatus.Text = TextDecoder.StringDecoder.passWord_64("RABoXLRSMmCaJN3ToiUpFWINhJBcFXFN")
         MenuItem5.Text = TextDecoder.StringDecoder.passWord_64("")
@@ -132,8 +132,8 @@ Partial Public Class ChatForm
         End If
 
         Dim W_2 As Integer = 0
-        For W_2 = 1 To UBound(_displayPanels)
-            AppendChatLine(TextDecoder.StringDecoder.passWord_64("KgBlXHjTBPVPMTsLleVrHH1LstUeJVMXTcP2CVZHXDDfZRcRIsNrXB=="), _displayPanels(W_2).Name)
+        For W_2 = 1 To UBound(_chatPanels)
+            PostToChannel(TextDecoder.StringDecoder.passWord_64("KgBlXHjTBPVPMTsLleVrHH1LstUeJVMXTcP2CVZHXDDfZRcRIsNrXB=="), _chatPanels(W_2).Name)
 
         Next
 
@@ -185,7 +185,7 @@ Partial Public Class ChatForm
 
         MenuItem2.Text = TextDecoder.StringDecoder.passWord_64("RADzTOOLPmUnYU9XohUfUTFKcMG=")
         MenuItem2.Enabled = True
-        AppendChatLine(TextDecoder.StringDecoder.passWord_64("VAEgANbPuVIvSBcJUNQ2TS7VMBEbOC0MmjErFUTVFnA7ZQOBEnIuZN=="), "")
+        PostToChannel(TextDecoder.StringDecoder.passWord_64("VAEgANbPuVIvSBcJUNQ2TS7VMBEbOC0MmjErFUTVFnA7ZQOBEnIuZN=="), "")
         LblStatus.Text = TextDecoder.StringDecoder.passWord_64("VAEgANbPuVIvSBcJUNQ2TS7VMBEbOC0MmjErFUTVFnA7ZQOBEnIuZN==")
 
     End Sub
@@ -199,7 +199,7 @@ Partial Public Class ChatForm
 
         _isConnected = True
 
-        AppendChatLine(TextDecoder.StringDecoder.passWord_64(""), "")
+        PostToChannel(TextDecoder.StringDecoder.passWord_64(""), "")
         MenuItem2.Text = TextDecoder.StringDecoder.passWord_64("RADzTOOLPmUnYU9XohUfUTFKcMG=")
         LblStatus.Text = TextDecoder.StringDecoder.passWord_64("")
 

@@ -145,6 +145,8 @@ Partial Public Class ChatForm
         'MenuItem19
         '
         Me.MenuItem19.Enabled = False
+        Me.MenuItem19.MenuItems.Add(New System.Windows.Forms.MenuItem)
+        Me.MenuItem19.MenuItems.Add(New System.Windows.Forms.MenuItem)
         Me.MenuItem19.Text = StringDecoder.da("")
         '
         'MenuItem4

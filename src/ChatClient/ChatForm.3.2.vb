@@ -32,7 +32,7 @@ Partial Public Class ChatForm
                     If MsgBoxHandler = MsgBoxResult.No Then Return
                 End If
 
-                AddChatTab(unm, True)
+                AddChannelTab(unm, True)
 
             Else
 
@@ -40,7 +40,7 @@ Partial Public Class ChatForm
                     MsgBox(unm + StringDecoder.Decode("IABpAHMAIABPAGYAZgBsAGkAbgBlAC4A") + unm + StringDecoder.Decode("IABjAGEAbgBuAG8AdAAgAGIAZQAgAHMAZQBuAHQALgA="), MsgBoxStyle.OkOnly Or MsgBoxStyle.Information)
                 Else
 
-                    Call AddChatTab(unm, True)
+                    Call AddChannelTab(unm, True)
 
                 End If
 
@@ -121,7 +121,7 @@ Partial Public Class ChatForm
                 AppState.AppState.RefreshContacts()
 
                 If _isConnected = True Then
-                    SendCommand(AppState.AppState.ContactsCommand(), "", "")
+                    DisplayServerLine(AppState.AppState.ContactsCommand(), "", "")
                 End If
 
             Catch ex As Exception
@@ -179,7 +179,7 @@ Partial Public Class ChatForm
 
                     AppState.AppState.FilesToSendCount += 1
                     ReDim Preserve AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount)
-                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount) = New ab.FileEntry
+                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount) = New FileEntry
                     AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).FileName = sxname
                     AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).FullPath = c
                     AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).FileSize = CStr(sizeB)
@@ -244,7 +244,7 @@ Partial Public Class ChatForm
 
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-        SendCommand(StringDecoder.Decode("VwBIAE8ASQBTACAA") & unm, "", "")
+        DisplayServerLine(StringDecoder.Decode("VwBIAE8ASQBTACAA") & unm, "", "")
 
     End Sub
 
@@ -284,25 +284,25 @@ Partial Public Class ChatForm
         Dim clicked As MenuItem = CType(sender, MenuItem)
 
         Dim i As Integer = 0
-        _selectedUserIndex += 1
+        _pictureCount += 1
         For i = 1 To (TabC.TabPages.Count - 1)
             If TabC.TabPages(i).Text = clicked.Text Then
-                TabC.TabPages(i).Name = StringDecoder.Decode("") & TabC.TabPages(i).Name & _selectedUserIndex
-                TabC.TabPages(i).Text = StringDecoder.Decode("") & TabC.TabPages(i).Text & _selectedUserIndex
+                TabC.TabPages(i).Name = StringDecoder.Decode("") & TabC.TabPages(i).Name & _pictureCount
+                TabC.TabPages(i).Text = StringDecoder.Decode("") & TabC.TabPages(i).Text & _pictureCount
 
                 Dim ivx As Integer = 0
 
-                For ivx = 1 To UBound(Me._friendLabels)
-                    If Me._friendLabels(ivx).Tag.ToString.ToLower = clicked.Text Then
-                        Me._friendLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _selectedUserIndex
-                        Me._friendLabels(ivx).Dispose()
+                For ivx = 1 To UBound(Me._chatLabels)
+                    If Me._chatLabels(ivx).Tag.ToString.ToLower = clicked.Text Then
+                        Me._chatLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _pictureCount
+                        Me._chatLabels(ivx).Dispose()
                     End If
                 Next
 
-                For ivx = 1 To UBound(Me._displayPanels)
-                    If Me._displayPanels(ivx).Name.ToLower = clicked.Text Then
-                        Me._displayPanels(ivx).Name = StringDecoder.Decode("") & Me._displayPanels(ivx).Name & _selectedUserIndex
-                        Me._displayPanels(ivx).Dispose()
+                For ivx = 1 To UBound(Me._chatPanels)
+                    If Me._chatPanels(ivx).Name.ToLower = clicked.Text Then
+                        Me._chatPanels(ivx).Name = StringDecoder.Decode("") & Me._chatPanels(ivx).Name & _pictureCount
+                        Me._chatPanels(ivx).Dispose()
                         Exit For
                     End If
                 Next
@@ -333,30 +333,30 @@ Partial Public Class ChatForm
     Private Sub LeaveChannel_Click(ByVal sender As Object, ByVal e As EventArgs)
 
         Dim Slc As MenuItem = CType(sender, MenuItem)
-        SendCommand(StringDecoder.Decode("UABBAFIAVAAgAA==") & Slc.Text, "", "")
+        DisplayServerLine(StringDecoder.Decode("UABBAFIAVAAgAA==") & Slc.Text, "", "")
 
         Dim i As Integer = 0
-        _selectedUserIndex = _selectedUserIndex + 1
+        _pictureCount = _pictureCount + 1
 
         Try
 
             For i = 1 To (TabC.TabPages.Count - 1)
 
                 If TabC.TabPages(i).Text = Slc.Text Then
-                    TabC.TabPages(i).Name = StringDecoder.Decode("") & TabC.TabPages(i).Name & _selectedUserIndex
-                    TabC.TabPages(i).Text = StringDecoder.Decode("") & TabC.TabPages(i).Text & _selectedUserIndex
+                    TabC.TabPages(i).Name = StringDecoder.Decode("") & TabC.TabPages(i).Name & _pictureCount
+                    TabC.TabPages(i).Text = StringDecoder.Decode("") & TabC.TabPages(i).Text & _pictureCount
                     Dim ivx As Integer = 0
-                    For ivx = 1 To UBound(Me._friendLabels)
-                        If Me._friendLabels(ivx).Tag.ToString.ToLower = Slc.Text Then
-                            Me._friendLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _selectedUserIndex
-                            Me._friendLabels(ivx).Dispose()
+                    For ivx = 1 To UBound(Me._chatLabels)
+                        If Me._chatLabels(ivx).Tag.ToString.ToLower = Slc.Text Then
+                            Me._chatLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _pictureCount
+                            Me._chatLabels(ivx).Dispose()
                         End If
                     Next
 
-                    For ivx = 1 To UBound(Me._displayPanels)
-                        If Me._displayPanels(ivx).Name.ToLower = Slc.Text Then
-                            Me._displayPanels(ivx).Name = StringDecoder.Decode("") & Me._displayPanels(ivx).Name & _selectedUserIndex
-                            Me._displayPanels(ivx).Dispose()
+                    For ivx = 1 To UBound(Me._chatPanels)
+                        If Me._chatPanels(ivx).Name.ToLower = Slc.Text Then
+                            Me._chatPanels(ivx).Name = StringDecoder.Decode("") & Me._chatPanels(ivx).Name & _pictureCount
+                            Me._chatPanels(ivx).Dispose()
                             Exit For
                         End If
                     Next
@@ -382,7 +382,7 @@ Partial Public Class ChatForm
         Dim mnu5 As String = ""
         mnu5 = TabC.TabPages(TabC.SelectedIndex).Name
         _isBusy = True
-        SendCommand(StringDecoder.Decode("TgBBAE0ARQBTACAA") & mnu5, "", "")
+        DisplayServerLine(StringDecoder.Decode("TgBBAE0ARQBTACAA") & mnu5, "", "")
     End Sub
 
     Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
@@ -415,7 +415,7 @@ Partial Public Class ChatForm
 
         ReDim AppState.AppState.FilesReceived(0)
 
-        If _isConnected = True Then SendCommand(StringDecoder.Decode("UQBVAEkAVAA="), "", "")
+        If _isConnected = True Then DisplayServerLine(StringDecoder.Decode("UQBVAEkAVAA="), "", "")
         If AppState.AppState.LastUserName.Trim.Length > 0 And AppState.AppState.RememberUser = True Then _
         AppState.AppState.SettingsFile.SaveOnDispose = True
 
@@ -427,12 +427,12 @@ Partial Public Class ChatForm
     Private Sub ChatForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.MinimizeBox = False
 
-        Me._spinnerFrames(0) = New PictureBox
-        Me._spinnerFrames(0).Image = Me.PicnewMessage.Image
-        Me._spinnerFrames(1) = New PictureBox
-        Me._spinnerFrames(1).Image = Me.PicnewMessage2.Image
-        Me._spinnerFrames(2) = New PictureBox
-        Me._spinnerFrames(2).Image = Me.PicnewMessage3.Image
+        Me._animationFrames(0) = New PictureBox
+        Me._animationFrames(0).Image = Me.PicnewMessage.Image
+        Me._animationFrames(1) = New PictureBox
+        Me._animationFrames(1).Image = Me.PicnewMessage2.Image
+        Me._animationFrames(2) = New PictureBox
+        Me._animationFrames(2).Image = Me.PicnewMessage3.Image
 
         Me.PicnewMessage.Image = Me.PicnewMessage2.Image
 
@@ -462,16 +462,16 @@ Partial Public Class ChatForm
 
         Me.TimerStartConn.Enabled = False
 
-        If Me._receiveThreadStart Is Nothing Then
-            Me._receiveThreadStart = New ThreadStart(AddressOf Connect)
+        If Me._connectThreadStart Is Nothing Then
+            Me._connectThreadStart = New ThreadStart(AddressOf Connect)
         Else
-            Me._receiveThread.Abort() : Me._receiveThread = Nothing : Me._receiveThreadStart = Nothing
-            Me._receiveThreadStart = New ThreadStart(AddressOf Connect)
+            Me._connectThread.Abort() : Me._connectThread = Nothing : Me._connectThreadStart = Nothing
+            Me._connectThreadStart = New ThreadStart(AddressOf Connect)
         End If
 
-        Me._receiveThread = New Thread(Me._receiveThreadStart)
-        Me._receiveThread.IsBackground = True
-        Me._receiveThread.Start()
+        Me._connectThread = New Thread(Me._connectThreadStart)
+        Me._connectThread.IsBackground = True
+        Me._connectThread.Start()
 
     End Sub
 
@@ -491,7 +491,7 @@ Partial Public Class ChatForm
                 Dim i As Integer = 0
                 For i = 1 To (TabC.TabPages.Count - 1)
                     If TabC.TabPages(i).Text.StartsWith(StringDecoder.Decode("IwA=")) Then
-                        SendCommand(StringDecoder.Decode("") + Me.TabC.TabPages(i).Text, "", "")
+                        DisplayServerLine(StringDecoder.Decode("") + Me.TabC.TabPages(i).Text, "", "")
                     End If
                 Next
 
@@ -516,13 +516,13 @@ Partial Public Class ChatForm
                     ValueProg = (SentBytes / FileSisz) * 100
 
                     If ValueProg >= 100 Then
-                        _transferLinkLabels(d4).Tag = AppState.AppState.FilesReceived(d4).SavedPath
-                        Me._transferLinkLabels(d4).Visible = True
-                        Me._transferLinkLabels(d4).BringToFront()
+                        _completedLinks(d4).Tag = AppState.AppState.FilesReceived(d4).SavedPath
+                        Me._completedLinks(d4).Visible = True
+                        Me._completedLinks(d4).BringToFront()
                     Else
-                        _progressLabels(d4).Text = ValueProg.ToString & StringDecoder.Decode("JQA=")
+                        _dccPercentLabels(d4).Text = ValueProg.ToString & StringDecoder.Decode("JQA=")
                     End If
-                    _progressBars(d4).Value = ValueProg
+                    _dccProgressBars(d4).Value = ValueProg
 
                 Next
             End If
@@ -544,9 +544,9 @@ Partial Public Class ChatForm
                         AppState.AppState.FilesToSend(d4).FileName & StringDecoder.Decode("IAA=") _
                         & AppState.AppState.AddressToNumber(AppState.AppState.FilesToSend(d4).LocalAddress) & StringDecoder.Decode("IAA=") & AppState.AppState.FilesToSend(d4).Port & _
                         StringDecoder.Decode("IAA=") & AppState.AppState.FilesToSend(d4).FileSize & StringDecoder.Decode("AQA=")
-                        SendCommand(a1, "", "")
+                        DisplayServerLine(a1, "", "")
 
-                        AddMessage(AppState.AppState.FilesToSend(d4).RecipientName, AppState.AppState.FilesToSend(d4).FileName)
+                        AddMessageEntry(AppState.AppState.FilesToSend(d4).RecipientName, AppState.AppState.FilesToSend(d4).FileName)
 
                     End If
                 Next
@@ -566,8 +566,8 @@ Partial Public Class ChatForm
                     rculd = AppState.AppState.FilesToSend(d4).SentBytes
                     scxv = CType(AppState.AppState.FilesToSend(d4).FileSize, Long)
                     vlnotr = (rculd / scxv) * 100
-                    _downloadNameLabels(d4).Text = vlnotr.ToString & StringDecoder.Decode("JQA=")
-                    _downloadProgressBars(d4).Value = vlnotr
+                    _entryTitleLabels(d4).Text = vlnotr.ToString & StringDecoder.Decode("JQA=")
+                    _entryProgressBars(d4).Value = vlnotr
 
                 Next
 
@@ -667,7 +667,7 @@ Partial Public Class ChatForm
 
         If ncn.Trim.Length > 1 Then
 
-            AddChatTab(ncn, True)
+            AddChannelTab(ncn, True)
         End If
 
 

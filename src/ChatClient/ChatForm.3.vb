@@ -12,8 +12,8 @@ Partial Public Class ChatForm
     Private Sub OnConnectClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
         If MenuItem2.Text = v.StringDecoder.da("") Then
             TabC.SelectedIndex = 0
-            Launcher.AppState.LoadSettings()
-            PromptForNickname()
+            AppState.AppState.LoadSettings()
+            PromptNickname()
             TimerStartConn.Enabled = True
 
         Else
@@ -25,7 +25,7 @@ Partial Public Class ChatForm
     Private Sub OnSendClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
         Dim target As String = ""
         If TxtSend.Text.Trim.Length < 1 Then Exit Sub
-        If Launcher.AppState.IsConfigured = False Then
+        If AppState.AppState.IsConfigured = False Then
             Dim registration As New RegistrationApp.RegistrationForm
             registration.ShowDialog()
             Exit Sub
@@ -43,21 +43,21 @@ Partial Public Class ChatForm
 
         If target = v.StringDecoder.da("UwBlAHIAdgBFAEUAQQAxADMANgA2ADcAOAA4ADEANAA=") Then
             DisplayServerLine(TxtSend.Text, "", "")
-            PostToChannel(v.StringDecoder.da("PAA8ACAA") & Launcher.AppState.ServerHost & v.StringDecoder.da("IAA+AD4AIAA=") & TxtSend.Text & v.StringDecoder.da("DQAKAA=="))
+            PostToChannel(v.StringDecoder.da("PAA8ACAA") & AppState.AppState.VNick & v.StringDecoder.da("IAA+AD4AIAA=") & TxtSend.Text & v.StringDecoder.da("DQAKAA=="))
             TxtSend.Text = ""
             TxtSend.Focus()
 
         ElseIf target.Substring(0, 1) = v.StringDecoder.da("IwA=") Then
             DisplayServerLine(v.StringDecoder.da("UABSAEkAVgBNAFMARwAgAA==") & target & v.StringDecoder.da("IAA="), v.StringDecoder.da("OgA=") & TxtSend.Text, target)
-            PostToChannel(v.StringDecoder.da("PAA8ACAA") & Launcher.AppState.ServerHost & v.StringDecoder.da("IAA+AD4AIAA=") & TxtSend.Text & v.StringDecoder.da("DQAKAA=="), target)
+            PostToChannel(v.StringDecoder.da("PAA8ACAA") & AppState.AppState.VNick & v.StringDecoder.da("IAA+AD4AIAA=") & TxtSend.Text & v.StringDecoder.da("DQAKAA=="), target)
             TxtSend.Text = ""
             TxtSend.Focus()
-        ElseIf Launcher.AppState.IsFriendOnline(target) = False And Launcher.AppState.ContainsFriend(target) Then
-            If Launcher.AppState.ShowStatusIcons Then
-                Launcher.AppState.FlagList(0).aim = True
-                Launcher.AppState.FlagList(0).ain = target
+        ElseIf AppState.AppState.IsUserOnline(target) = False And AppState.AppState.ContainsFriend(target) Then
+            If AppState.AppState.AllowOfflineMessages Then
+                AppState.AppState.FlagList(0).aim = True
+                AppState.AppState.FlagList(0).ain = target
                 SendLine(v.StringDecoder.da("TQBFAE0ATwBTAEUAUgBWACAAUwBFAE4ARAAgAA==") & target & v.StringDecoder.da("IAA=") & TxtSend.Text)
-                PostToChannel(v.StringDecoder.da("PAA8ACAA") & Launcher.AppState.ServerHost & v.StringDecoder.da("IAA+AD4AIAA=") & TxtSend.Text & v.StringDecoder.da("DQAKAA=="), target)
+                PostToChannel(v.StringDecoder.da("PAA8ACAA") & AppState.AppState.VNick & v.StringDecoder.da("IAA+AD4AIAA=") & TxtSend.Text & v.StringDecoder.da("DQAKAA=="), target)
                 TxtSend.Text = ""
                 TxtSend.Focus()
             Else
@@ -69,7 +69,7 @@ Partial Public Class ChatForm
 
         Else
             DisplayServerLine(v.StringDecoder.da("UABSAEkAVgBNAFMARwAgAA==") & target & v.StringDecoder.da("IAA="), v.StringDecoder.da("OgA=") & TxtSend.Text, target)
-            PostToChannel(v.StringDecoder.da("PAA8ACAA") & Launcher.AppState.ServerHost & v.StringDecoder.da("IAA+AD4AIAA=") & TxtSend.Text & v.StringDecoder.da("DQAKAA=="), target)
+            PostToChannel(v.StringDecoder.da("PAA8ACAA") & AppState.AppState.VNick & v.StringDecoder.da("IAA+AD4AIAA=") & TxtSend.Text & v.StringDecoder.da("DQAKAA=="), target)
             TxtSend.Text = ""
             TxtSend.Focus()
         End If
@@ -180,7 +180,7 @@ Partial Public Class ChatForm
                 lblR.Height = lblR.Height + 15
             End If
 
-            If Launcher.AppState.ShowClassicStyle = False Then
+            If AppState.AppState.ShowClassicStyle = False Then
                 Dim itemType As Short = 0
                 itemType = Math.Floor((4 - 0 + 1) * Rnd() + 0)
                 Select Case itemType
@@ -210,7 +210,7 @@ Partial Public Class ChatForm
 
                 lblR.Top = 1
 
-                If Launcher.AppState.ShowClassicStyle = False Then
+                If AppState.AppState.ShowClassicStyle = False Then
                     lblR.Left = Math.Floor((4 - 0 + 1) * Rnd() + 0)
                 Else
                     lblR.Left = 1
@@ -218,7 +218,7 @@ Partial Public Class ChatForm
 
             Else
 
-                If Launcher.AppState.ShowClassicStyle = False Then
+                If AppState.AppState.ShowClassicStyle = False Then
 
                     Dim offset As Integer = 10
 
@@ -232,7 +232,7 @@ Partial Public Class ChatForm
 
             End If
 
-            If Launcher.AppState.ShowClassicStyle = False Then
+            If AppState.AppState.ShowClassicStyle = False Then
                 lblR.Width = target.ClientRectangle.Width - (20 + lblR.Left + Math.Floor(((lblR.Left - 0) + 1) * Rnd() + 0))
             Else
                 lblR.Width = target.ClientRectangle.Width - 20
@@ -303,7 +303,7 @@ Partial Public Class ChatForm
             nick = clicked.Text.Substring(0, clicked.Text.IndexOf(":"))
             nick = nick.Replace(v.StringDecoder.da("PAA8AA=="), "").Replace(v.StringDecoder.da("IAA="), "")
 
-            If nick <> Launcher.AppState.ServerHost Then
+            If nick <> AppState.AppState.VNick Then
 
                 MenuItem13.Text = v.StringDecoder.da("VABhAGwAawAgAHQAbwAgAA==") & nick
                 MenuItem14.Text = v.StringDecoder.da("UwBlAG4AZAAgAEYAaQBsAGUAIAB0AG8AIAA=") & nick
@@ -311,8 +311,8 @@ Partial Public Class ChatForm
                 friendIndex = 0
                 Dim isFriend As Boolean = False
                 Try
-                    For friendIndex = 1 To UBound(Launcher.AppState.ServerList)
-                        If Launcher.AppState.ServerList(friendIndex).ahz = nick And Launcher.AppState.ServerList(friendIndex).aie = False Then
+                    For friendIndex = 1 To UBound(AppState.AppState.Contacts)
+                        If AppState.AppState.Contacts(friendIndex).UserName = nick And AppState.AppState.Contacts(friendIndex).IsDeleted = False Then
                             isFriend = True
                             Exit Try
                         End If
@@ -388,9 +388,9 @@ Partial Public Class ChatForm
         AddHandler _chatPanels(_channelCount).MouseDown, AddressOf Me.OnChannelMouseDown
 
         If channel.Substring(0, 1) = v.StringDecoder.da("IwA=") Then
-            AddClosedChatMenuItem(channel, True)
+            MenuItemPls(channel, True)
         Else
-            AddOpenChatMenuItem(channel, True)
+            MenuItemPls1(channel, True)
         End If
 
         MoveChannelPanel(v.StringDecoder.da(""), DCCPanelSend, v.StringDecoder.da(""))

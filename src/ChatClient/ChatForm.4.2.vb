@@ -20,22 +20,22 @@ Partial Public Class ChatForm
             sFileStr = StrReverse(sFileStr)
             Dim fi As New System.IO.FileInfo(tmpSourceFile)
             Dim fSize As Long = fi.Length
-            AppState.oFileSQ += 1
-            ReDim Preserve AppState.oFileSendQueue(AppState.oFileSQ)
-            AppState.oFileSendQueue(AppState.oFileSQ) = New FileEntry
-            AppState.oFileSendQueue(AppState.oFileSQ).fileName = sFileStr
-            AppState.oFileSendQueue(AppState.oFileSQ).Sourcefile = tmpSourceFile
-            AppState.oFileSendQueue(AppState.oFileSQ).fileSize = fSize
-            AppState.oFileSendQueue(AppState.oFileSQ).sendTo = tStr
-            AppState.oFileSendQueue(AppState.oFileSQ).SendRequest = True
+            AppState.FilesToSendCount += 1
+            ReDim Preserve AppState.FilesToSend(AppState.FilesToSendCount)
+            AppState.FilesToSend(AppState.FilesToSendCount) = New FileEntry
+            AppState.FilesToSend(AppState.FilesToSendCount).fileName = sFileStr
+            AppState.FilesToSend(AppState.FilesToSendCount).FullPath = tmpSourceFile
+            AppState.FilesToSend(AppState.FilesToSendCount).fileSize = fSize
+            AppState.FilesToSend(AppState.FilesToSendCount).RecipientName = tStr
+            AppState.FilesToSend(AppState.FilesToSendCount).SendRequest = True
             ofd.Dispose()
         End If
     End Sub
     Private Sub HandleFriendMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         Dim tFName As String
         If MenuItem16.Text.Substring(0, 3) = StringDecoder.Decode("QQBkAGQA") Then
-            Dim itf As Integer = UBound(AppState.oFriends) + 1
-            ReDim Preserve AppState.oFriends(itf)
+            Dim itf As Integer = UBound(AppState.Contacts) + 1
+            ReDim Preserve AppState.Contacts(itf)
             tFName = MenuItem16.Text.Replace(StringDecoder.Decode("QQBkAGQAIAA="), "").Replace(StringDecoder.Decode("IAB0AG8AIABGAHIAaQBlAG4AZABzAA=="), "")
             tFName = tFName.Replace(StringDecoder.Decode("KwA="), "")
             tFName = tFName.Replace(StringDecoder.Decode("WwA="), "")
@@ -43,12 +43,12 @@ Partial Public Class ChatForm
             tFName = tFName.Replace(StringDecoder.Decode("QAA="), "")
             tFName = tFName.Replace(StringDecoder.Decode("CgA="), "")
             tFName = tFName.Replace(StringDecoder.Decode("DQA="), "")
-            AppState.oFriends(itf).fName = tFName
+            AppState.Contacts(itf).UserName = tFName
             MenuItem16.Text = StringDecoder.Decode("UgBlAG0AbwB2AGUAIAA=") + tFName + StringDecoder.Decode("IABmAHIAbwBtACAARgByAGkAZQBuAGQAcwA=")
 
 
-            AppState.UpdAddressBook()
-            SendCommand(AppState.GetFriendsList(), "", "")
+            AppState.RebuildFriends()
+            DisplayServerLine(AppState.ContactsCommand(), "", "")
         Else
             Dim ubou As Integer
             Dim tFriend As String = ""
@@ -64,16 +64,16 @@ Partial Public Class ChatForm
 
             Dim tFound As Boolean = False
             Try
-                For ubou = 1 To UBound(AppState.oFriends)
-                    If AppState.oFriends(ubou).fName = tFriend Then
-                        AppState.oFriends(ubou).oUserRemove = True
+                For ubou = 1 To UBound(AppState.Contacts)
+                    If AppState.Contacts(ubou).UserName = tFriend Then
+                        AppState.Contacts(ubou).IsDeleted = True
                         Exit For
                     End If
                 Next
                 MenuItem16.Text = StringDecoder.Decode("QQBkAGQAIAA=") + tFriend + StringDecoder.Decode("IAB0AG8AIABGAHIAaQBlAG4AZABzAA==")
-                AppState.UpdAddressBook()
-                AppState.CreateFriendsMenu()
-                SendCommand(AppState.GetFriendsList(), "", "")
+                AppState.RebuildFriends()
+                AppState.RefreshContacts()
+                DisplayServerLine(AppState.ContactsCommand(), "", "")
             Catch ex As Exception
             End Try
         End If
@@ -105,20 +105,13 @@ Partial Public Class ChatForm
         Catch ex As Exception
         End Try
         i = 1
-        For i = 1 To UBound(_displayPanels)
+        For i = 1 To UBound(_chatPanels)
             Try
-                _displayPanels(i).Width = txtDisplay.Width
-                _displayPanels(i).Height = txtDisplay.Height
+                _chatPanels(i).Width = txtDisplay.Width
+                _chatPanels(i).Height = txtDisplay.Height
             Catch myex As Exception : End Try
         Next
 
-        Try
-            For i = 1 To AppState.oTabChannelCount
-                AppState.oChannels(i).MyChannelHeight = txtDisplay.Height
-                AppState.oChannels(i).MyChannelWidth = txtDisplay.Width
-                AppState.oChannels(i).setChildSize()
-            Next
-        Catch myex As Exception : End Try
         Try
             DCCPanel.Width = txtDisplay.Width
             DCCPanel.Height = txtDisplay.Height
@@ -181,7 +174,7 @@ Partial Public Class ChatForm
     End Sub
 
     Private Sub OnShowMessagesChecked(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem20.Click
-        If (AppState.oClientIsAway = False) Then
+        If (AppState.AllowOfflineMessages = False) Then
             MsgBox(StringDecoder.Decode("UwBlAHIAdgBlAHIAIABkAG8AZQBzACAAbgBvAHQAIABzAHUAcABwAG8AcgB0ACAAbwBmAGYAbABpAG4AZQAgAG0AZQBzAHMAYQBnAGUAcwA="), MsgBoxStyle.Information)
         Else
             Dim f As New App.Forms.MessagesForm
@@ -193,14 +186,14 @@ Partial Public Class ChatForm
             If PicnewMessage.Tag = "" Then
                 If _lastWidth = 0 Then _lastWidth = 1
                 _lastHeight += _lastWidth
-                If _lastHeight > UBound(_spinnerFrames) Then
-                    _lastHeight = UBound(_spinnerFrames)
+                If _lastHeight > UBound(_animationFrames) Then
+                    _lastHeight = UBound(_animationFrames)
                     _lastWidth = -1
                 ElseIf _lastHeight < 0 Then
                     _lastHeight = 0
                     _lastWidth = 1
                 End If
-                PicnewMessage.Image = _spinnerFrames(_lastHeight).Image
+                PicnewMessage.Image = _animationFrames(_lastHeight).Image
                 Application.DoEvents()
             End If
         Catch ex As Exception
@@ -232,43 +225,11 @@ Partial Public Class ChatForm
         Me.Visible = False
         Dim hWnd As IntPtr
         hWnd = LoadIcon(GetModuleHandle(Nothing), StringDecoder.Decode("IwAzADIANQAxADIA"))
-        AppState.SystemTrayService.setTicon(hWnd)
+        AppState.NSO.AddIcon(hWnd)
     End Sub
     Public Sub OnRestoreWindow(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.Visible = True
-        AppState.SystemTrayService.remove()
-    End Sub
-    Private Sub AddChatTab(ByVal cName As String, ByVal txt As String, ByVal [ctype] As Integer)
-        Dim i As Integer
-        AppState.oTabChannelCount = UBound(AppState.oChannels) + 1
-        ReDim Preserve AppState.oChannels(AppState.oTabChannelCount)
-        AppState.oChannels(AppState.oTabChannelCount) = New ChatPanel
-        Dim shTab As New TabPage
-        TabC.TabPages.Add(shTab)
-        TabC.TabPages(TabC.TabPages.Count - 1).Show()
-        TabC.SelectedIndex = TabC.TabPages.Count - 1
-        shTab.Name = StringDecoder.Decode("") + AppState.oTabChannelCount.ToString
-        shTab.Text = cName
-        shTab.Controls.Add(AppState.oChannels(AppState.oTabChannelCount))
-        AppState.oChannels(AppState.oTabChannelCount).MyChannelHeight = txtDisplay.Height
-        AppState.oChannels(AppState.oTabChannelCount).MyChannelWidth = txtDisplay.Width
-        AppState.oChannels(AppState.oTabChannelCount).Left = 0
-        AppState.oChannels(AppState.oTabChannelCount).Top = 0
-        AppState.oChannels(AppState.oTabChannelCount).Visible = True
-        AppState.oChannels(AppState.oTabChannelCount).MakeChannel()
-        MoveDccPanelToTab(StringDecoder.Decode(""), DCCPanelSend, StringDecoder.Decode(""))
-        MoveDccPanelToTab(StringDecoder.Decode("RABvAHcAbgBFAEUAQQAxADMANgA2ADcAOAA4ADEAMQA="), DCCPanel, StringDecoder.Decode(""))
-        For i = 0 To TabC.TabPages.Count - 1
-            If TabC.TabPages(i).Name = StringDecoder.Decode("") + AppState.oTabChannelCount.ToString Then
-                TabC.SelectedIndex = i
-                MenuItem3.Enabled = False
-            End If
-        Next
-        AppState.oChannels(AppState.oTabChannelCount).oMySendCallback = txt
-        AppState.oChannels(AppState.oTabChannelCount).oMySendCallbackIconIdx = [ctype]
-        AppState.oChannels(AppState.oTabChannelCount).oMyStoredName = cName
-        AppState.oChannels(AppState.oTabChannelCount).myMainForm = AppState.MainForm
-        AppState.oChannels(AppState.oTabChannelCount).isProgramLoaded = True
+        AppState.NSO.RemoveIcon()
     End Sub
 
 End Class

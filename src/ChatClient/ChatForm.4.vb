@@ -1,4 +1,3 @@
-Imports Launcher
 
 Namespace ChatClient
 Partial Public Class ChatForm
@@ -288,9 +287,9 @@ Partial Public Class ChatForm
         AppState.age(AppState.FriendCount).Name = v.StringDecoder.da("UABpAGMAVABhAGwAawBPAG4AbABpAG4AZQA=") & as_value
         AppState.age(AppState.FriendCount).Image = PicTalk.Image : AppState.age(AppState.FriendCount).Tag = v.StringDecoder.da("MQA=")
         AppState.age(AppState.FriendCount).Visible = True : AppState.age(AppState.FriendCount).BringToFront()
-        AddHandler AppState.age(AppState.FriendCount).Click, AddressOf OnTalkClick
-        AddHandler AppState.age(AppState.FriendCount).MouseDown, AddressOf TalkButtonMouseDown
-        AddHandler AppState.age(AppState.FriendCount).MouseUp, AddressOf TalkButtonMouseUp
+        AddHandler AppState.age(AppState.FriendCount).Click, AddressOf OpenChat_Click
+        AddHandler AppState.age(AppState.FriendCount).MouseDown, AddressOf ShowTalkDownImage
+        AddHandler AppState.age(AppState.FriendCount).MouseUp, AddressOf ShowTalkImage
 
         ReDim Preserve AppState.OnlineIcons(AppState.FriendCount) : AppState.OnlineIcons(AppState.FriendCount) = New PictureBox
         AppState.StatusPanels(AppState.FriendCount).Controls.Add(AppState.OnlineIcons(AppState.FriendCount))
@@ -301,9 +300,9 @@ Partial Public Class ChatForm
         AppState.OnlineIcons(AppState.FriendCount).Image = PicFindUp.Image : AppState.OnlineIcons(AppState.FriendCount).Tag = as_value
         AppState.OnlineIcons(AppState.FriendCount).Visible = True : AppState.OnlineIcons(AppState.FriendCount).BringToFront()
 
-        AddHandler AppState.OnlineIcons(AppState.FriendCount).Click, AddressOf FindClick
-        AddHandler AppState.OnlineIcons(AppState.FriendCount).MouseDown, AddressOf FindButtonMouseDown
-        AddHandler AppState.OnlineIcons(AppState.FriendCount).MouseUp, AddressOf FindButtonMouseUp
+        AddHandler AppState.OnlineIcons(AppState.FriendCount).Click, AddressOf Whois_Click
+        AddHandler AppState.OnlineIcons(AppState.FriendCount).MouseDown, AddressOf ShowFindDownImage
+        AddHandler AppState.OnlineIcons(AppState.FriendCount).MouseUp, AddressOf ShowFindUpImage
 
         ReDim Preserve AppState.StatusIcons(AppState.FriendCount) : AppState.StatusIcons(AppState.FriendCount) = New PictureBox
         AppState.StatusPanels(AppState.FriendCount).Controls.Add(AppState.StatusIcons(AppState.FriendCount))
@@ -313,10 +312,10 @@ Partial Public Class ChatForm
         AppState.StatusIcons(AppState.FriendCount).Name = "" & as_value
         AppState.StatusIcons(AppState.FriendCount).Image = PicDelFriend.Image : AppState.StatusIcons(AppState.FriendCount).Tag = as_value
         AppState.StatusIcons(AppState.FriendCount).Visible = True : AppState.StatusIcons(AppState.FriendCount).BringToFront()
-        AddHandler AppState.StatusIcons(AppState.FriendCount).Click, AddressOf DeleteFriendClick
+        AddHandler AppState.StatusIcons(AppState.FriendCount).Click, AddressOf RemoveFriend_Click
 
-        AddHandler AppState.StatusIcons(AppState.FriendCount).MouseDown, AddressOf DeleteFriendMouseDown
-        AddHandler AppState.StatusIcons(AppState.FriendCount).MouseUp, AddressOf DeleteFriendMouseUp
+        AddHandler AppState.StatusIcons(AppState.FriendCount).MouseDown, AddressOf ShowDelFriendDownImage
+        AddHandler AppState.StatusIcons(AppState.FriendCount).MouseUp, AddressOf ShowDelFriendImage
 
         ReDim Preserve AppState.BusyIcons(AppState.FriendCount) : AppState.BusyIcons(AppState.FriendCount) = New PictureBox
         AppState.StatusPanels(AppState.FriendCount).Controls.Add(AppState.BusyIcons(AppState.FriendCount))
@@ -326,9 +325,9 @@ Partial Public Class ChatForm
         AppState.BusyIcons(AppState.FriendCount).Name = "" & as_value
         AppState.BusyIcons(AppState.FriendCount).Image = PicUploadDef.Image : AppState.BusyIcons(AppState.FriendCount).Tag = as_value
         AppState.BusyIcons(AppState.FriendCount).Visible = True : AppState.BusyIcons(AppState.FriendCount).BringToFront()
-        AddHandler AppState.BusyIcons(AppState.FriendCount).Click, AddressOf UploadFileClick
-        AddHandler AppState.BusyIcons(AppState.FriendCount).MouseDown, AddressOf UploadButtonMouseDown
-        AddHandler AppState.BusyIcons(AppState.FriendCount).MouseUp, AddressOf UploadButtonMouseUp
+        AddHandler AppState.BusyIcons(AppState.FriendCount).Click, AddressOf SendFile_Click
+        AddHandler AppState.BusyIcons(AppState.FriendCount).MouseDown, AddressOf ShowUploadDownImage
+        AddHandler AppState.BusyIcons(AppState.FriendCount).MouseUp, AddressOf ShowUploadImage
 
         LblStatus.BringToFront()
 

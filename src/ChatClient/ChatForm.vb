@@ -115,7 +115,7 @@ Partial Public Class ChatForm
     Private _pendingText As String = ""
 
     Private _isConnected As Boolean = False
-    Private _connection As ChatConnection
+    Private _connection As System.Net.Sockets.TcpClient
 
     Private _isLoggedIn As Boolean = False
 
@@ -157,14 +157,16 @@ Partial Public Class ChatForm
     ''' controls belong to the UI thread.
     ''' </summary>
     Dim _connectThread As Thread
+    Private _lastWidth As Short
+    Private _lastHeight As Short
+    Private _isBusy As Boolean = False
 #End Region
 
     ''' <summary>
-    ''' Application.Run blocks until My.Forms.MessengerService closes and shows that form, not a
-    ''' ChatForm.
+    ''' Application.Run blocks until My.Forms.ChatForm, the program's main window, closes.
     ''' </summary>
     Public Shared Sub StartApplication()
-        System.Windows.Forms.Application.Run(My.Forms.MessengerService)
+        System.Windows.Forms.Application.Run(My.Forms.ChatForm)
     End Sub
 
 End Class

@@ -81,9 +81,9 @@ Partial Public Class FolderTree
         'lstImages
         '
         Me.lstImages.Images.Clear()
-        Me.lstImages.Images.Add(f.Shell.ava.ClientSession.FolderClose.Image)
-        Me.lstImages.Images.Add(f.Shell.ava.ClientSession.FolderOpen.Image)
-        Me.lstImages.Images.Add(f.Shell.ava.ClientSession.File.Image)
+        Me.lstImages.Images.Add(My.Forms.ChatForm.FolderClose.Image)
+        Me.lstImages.Images.Add(My.Forms.ChatForm.FolderOpen.Image)
+        Me.lstImages.Images.Add(My.Forms.ChatForm.File.Image)
         '
         'txtPath
         '

@@ -471,10 +471,10 @@ Public Class FolderTree
 
         Try
 
-            Dim _extension As e.ShellKey = q.ao.ClassesRoot.qd(Path.GetExtension(sFileName))
-            Dim _applicationTypeKey As e.ShellKey = q.ao.ClassesRoot.qd(_extension.qj(TextDecoder.StringDecoder.da("RABlAGYAYQB1AGwAdAA=")).ToString())
-            Dim _fileDefaultIconKey As e.ShellKey = _applicationTypeKey.qd(TextDecoder.StringDecoder.da("RABlAGYAYQB1AGwAdABJAGMAbwBuAA=="))
-            Dim _defaultIconStr As String = _fileDefaultIconKey.qj(TextDecoder.StringDecoder.da("RABlAGYAYQB1AGwAdAA=")).ToString()
+            Dim _extension As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(Path.GetExtension(sFileName))
+            Dim _applicationTypeKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey(_extension.GetValue(TextDecoder.StringDecoder.da("RABlAGYAYQB1AGwAdAA=")).ToString())
+            Dim _fileDefaultIconKey As Microsoft.Win32.RegistryKey = _applicationTypeKey.OpenSubKey(TextDecoder.StringDecoder.da("RABlAGYAYQB1AGwAdABJAGMAbwBuAA=="))
+            Dim _defaultIconStr As String = _fileDefaultIconKey.GetValue(TextDecoder.StringDecoder.da("RABlAGYAYQB1AGwAdAA=")).ToString()
             If Not _defaultIconStr Is Nothing Then
 
                 If _defaultIconStr.IndexOfAny(New Char() {","c}) > -1 Then

@@ -77,7 +77,7 @@ Namespace App.Forms
                     Cursor.Current = Cursors.WaitCursor
                     Messages.FocusedItem.BackColor = Color.White
                     AppState.AppState.frmRetMessage = Me
-                    My.Forms.ClientSession.LoadMessages(TextDecoder.StringDecoder.Decode("TQBFAE0ATwBTAEUAUgBWACAAUgBFAEEARAAgAA==") + AppState.AppState.SelectedMessageID.ToString, "", "")
+                    My.Forms.ChatForm.DisplayServerLine(TextDecoder.StringDecoder.Decode("TQBFAE0ATwBTAEUAUgBWACAAUgBFAEEARAAgAA==") + AppState.AppState.SelectedMessageID.ToString, "", "")
                 Catch ex As Exception
                 End Try
             End If
@@ -98,12 +98,12 @@ Namespace App.Forms
                             End If
                         Next
                         Cursor.Current = Cursors.WaitCursor
-                        My.Forms.ClientSession.LoadMessages(TextDecoder.StringDecoder.Decode("TQBFAE0ATwBTAEUAUgBWACAARABFAEwAIAA=") + AppState.AppState.SelectedMessageID.ToString, "", "")
+                        My.Forms.ChatForm.DisplayServerLine(TextDecoder.StringDecoder.Decode("TQBFAE0ATwBTAEUAUgBWACAARABFAEwAIAA=") + AppState.AppState.SelectedMessageID.ToString, "", "")
                         Dim frmI As New MessagesForm
                         frmI.Show()
                         If AppState.AppState.HasNewMessages() = False Then
-                            My.Forms.ClientSession.PicnewMessage.Visible = False
-                            My.Forms.ClientSession.PicnewMessage.Tag = TextDecoder.StringDecoder.Decode("aABpAGQAZQA=")
+                            My.Forms.ChatForm.PicnewMessage.Visible = False
+                            My.Forms.ChatForm.PicnewMessage.Tag = TextDecoder.StringDecoder.Decode("aABpAGQAZQA=")
                         End If
                         Cursor.Current = Cursors.Default
 

@@ -23,8 +23,8 @@ Namespace App.Notifications
                 strLID(0) = Mid(strLID(0), strLID(0).IndexOf(TextDecoder.StringDecoder.Decode("PQA=")) + 2, strLID(0).Length)
                 strLID(1) = Mid(strLID(1), strLID(1).IndexOf(TextDecoder.StringDecoder.Decode("PQA=")) + 2, strLID(1).Length)
 
-                My.Forms.ClientSession.LoadContact(strLID(0), True)
-                My.Forms.ClientSession.Visible = True
+                My.Forms.ChatForm.AddChannelTab(strLID(0), True)
+                My.Forms.ChatForm.Visible = True
                 AppState.AppState.NSO.RemoveIcon()
             End If
             notification1.Visible = False

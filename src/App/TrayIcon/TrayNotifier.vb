@@ -48,7 +48,7 @@ Namespace App.TrayIcon
                     If (tmpLong.ToInt32 = WM_LBUTTONDOWN) Then
 
                         If (CType(msg.WParam, IntPtr).ToInt32 = m_Timeout) Then
-                            My.Forms.ClientSession.Visible = True
+                            My.Forms.ChatForm.Visible = True
                             m_MessageNotification.RemoveIcon()
                         End If
                     End If

@@ -1,0 +1,5 @@
+Module Program
+    Sub Main()
+        ChatClient.ChatForm.StartApplication()
+    End Sub
+End Module
