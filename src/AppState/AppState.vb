@@ -87,7 +87,7 @@ Namespace AppState
         Public SelectedMessageID As Integer
         Public MessageLoaded As Boolean
         Public FullMessageDelete As Boolean
-        Public frmRetMessage As Form
+        Public frmRetMessage As App.Forms.MessagesForm
 
         ' File transfers
         Public FilesToSend(0) As FileEntry

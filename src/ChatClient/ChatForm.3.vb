@@ -173,7 +173,7 @@ Partial Public Class ChatForm
             intNPntSize = lblR.Font.Size
             pxWidth = Convert.ToInt32(PointsToPixels(intNPntSize, graph.DpiX)) * (lblR.Text.Length)
             sfRetio = Convert.ToInt32(pxWidth / (target.ClientRectangle.Width - 20)).ToString & v.StringDecoder.da("MAA=")
-            lblR.Height = Convert.ToInt32(sfRetio)
+            lblR.Height = Val(sfRetio)
             If pxWidth / 4 < target.ClientRectangle.Width Then
                 lblR.Height = 40
             Else

@@ -14,7 +14,15 @@ Public Module UI
 
     ''' <summary>Opens the main window as the start does, on a friends file made for the test.</summary>
     Public Function OpenMainWindow(ParamArray friends As String()) As ChatClient.ChatForm
-        My.MyProject.Forms.ChatForm = Nothing
+        Dim old As ChatClient.ChatForm = My.MyProject.Forms.m_ChatForm
+        If old IsNot Nothing Then
+            old.TimerEvents.Stop()
+            old.TimerWatchUsers.Stop()
+            old.TimerStartConn.Stop()
+            old.inComingOfflineMessage.Stop()
+            old.Disconnect()
+            My.MyProject.Forms.ChatForm = Nothing
+        End If
         File.WriteAllLines(Path.Combine(Folder, "friends.txt"), friends)
         Dim form As ChatClient.ChatForm = My.MyProject.Forms.ChatForm
         form.Show()
@@ -27,6 +35,35 @@ Public Module UI
         Dim found As New List(Of String) From {root.Text}
         For Each child As Control In root.Controls
             found.AddRange(Texts(child))
+        Next
+        Return found
+    End Function
+End Module
+
+Public Module Replies
+    ''' <summary>Answers the next window the program opens (a MsgBox, an InputBox or a form) with reply.</summary>
+    Public Sub Answer(ByVal reply As Action(Of Form))
+        Dim known As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList()
+        Dim timer As New Windows.Forms.Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                For Each opened As Form In Application.OpenForms
+                    If Not known.Contains(opened) AndAlso opened.Visible Then
+                        timer.Dispose()
+                        reply(opened)
+                        Exit For
+                    End If
+                Next
+            End Sub
+        timer.Start()
+    End Sub
+
+    ''' <summary>The buttons and boxes of a window, to read and click.</summary>
+    Public Function Find(Of T As Control)(ByVal root As Control) As List(Of T)
+        Dim found As New List(Of T)
+        For Each child As Control In root.Controls
+            If TypeOf child Is T Then found.Add(DirectCast(child, T))
+            found.AddRange(Find(Of T)(child))
         Next
         Return found
     End Function

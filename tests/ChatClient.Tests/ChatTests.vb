@@ -1,0 +1,56 @@
+Public Class ChatTests
+    <Fact>
+    Public Sub ConnectAsksForNickOffersOwnerNameAndSendsPassword()
+        Dim form = UI.OpenMainWindow()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Chat.Settings(CType(listener.LocalEndpoint, Net.IPEndPoint).Port, "", "secret")
+        Dim offered As String = Nothing
+        Replies.Answer(Sub(prompt)
+                           offered = Replies.Find(Of TextBox)(prompt)(0).Text
+                           Replies.Find(Of TextBox)(prompt)(0).Text = "newbie"
+                           Replies.Find(Of Button)(prompt)(0).PerformClick()
+                       End Sub)
+        form.MenuItem2.PerformClick()
+        Assert.Equal(Environment.UserName, offered)
+        Assert.Equal("newbie", AppState.AppState.VNick)
+
+        Assert.True(UI.WaitFor(Function() listener.Pending))
+        Using server As New Peer(listener.AcceptTcpClient(), L("DQA="))
+            server.WaitLine(Function(line) line.Contains(L("IABhACAAYQAgAGEADQAKAE4ASQBDAEsAIAA=") & "newbie" & L("DQAKAA==")))
+            Assert.False(form.MenuItem4.Enabled)
+            server.Send(":srv " & L("VQBTAEUAUgAgAA==") & "newbie")
+            server.WaitLine(Function(line) line = L("SQBEAEUATgBUAEkARgBZACAA") & "secret")
+            Assert.True(form.IsReady)
+            Assert.True(form.MenuItem4.Enabled And form.MenuItem17.Enabled And form.MenuItem20.Enabled)
+            form.Disconnect()
+        End Using
+        listener.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub RoomAndPrivateMessagesShownAndChatLineMenuFindsTheNick()
+        Dim form = UI.OpenMainWindow()
+        Dim nick = Chat.Unique("me"), name = Chat.Unique("talk"), room = L("IwA=") & name
+        Chat.Connect(form, nick)
+        Chat.JoinFromMenu(form, name)
+        Using other As New Peer(Chat.Unique("them"))
+            other.Send(room)
+            other.WaitLine(Function(line) line = ":" & other.Nick & " " & room)
+            other.Send(L("UABSAEkAVgBNAFMARwAgAA==") & room & L("IAA=") & L("OgA=") & "hello room")
+            Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, room).Any(Function(t) t.Contains("hello room"))))
+
+            Dim panel = form.TabC.TabPages(room).Controls.OfType(Of Panel).Single
+            Dim bubble = panel.Controls.Cast(Of Control).Single(Function(c) c.Text.Contains("hello room"))
+            Dim press = GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            ' Mono's ContextMenu.Show waits in a loop of its own until the menu closes: a disposed menu does not open.
+            form.ContextMenuUsers.Dispose()
+            press.Invoke(panel, {New MouseEventArgs(MouseButtons.Left, 1, bubble.Left + 1, bubble.Top + 1, 0)})
+            Assert.Equal(L("VABhAGwAawAgAHQAbwAgAA==") & other.Nick, form.MenuItem13.Text)
+
+            other.Send(L("UABSAEkAVgBNAFMARwAgAA==") & nick & L("IAA=") & L("OgA=") & "just you")
+            Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, other.Nick).Any(Function(t) t.Contains("just you"))))
+        End Using
+        form.Disconnect()
+    End Sub
+End Class
