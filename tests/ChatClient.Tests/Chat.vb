@@ -52,13 +52,14 @@ Public Module Chat
         Assert.True(UI.WaitFor(Function() form.IsReady))
     End Sub
 
-    ''' <summary>Joins a room from the menu, typing its name into the prompt.</summary>
+    ''' <summary>Joins a room from the menu, typing its name into the prompt, and waits for the server's answer.</summary>
     Public Sub JoinFromMenu(ByVal form As ChatClient.ChatForm, ByVal room As String)
         Replies.Answer(Sub(prompt)
                            Replies.Find(Of TextBox)(prompt)(0).Text = room
                            Replies.Find(Of Button)(prompt)(0).PerformClick()
                        End Sub)
         form.MenuItem4.PerformClick()
+        Assert.True(UI.WaitFor(Function() TabTexts(form, L("IwA=") & room).Any(Function(t) t.Contains(AppState.AppState.VNick & L("IAA=") & L("IwA=") & room))))
     End Sub
 
     ''' <summary>The texts shown in the tab whose name is given.</summary>
