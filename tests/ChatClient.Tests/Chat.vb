@@ -13,7 +13,7 @@ Public Module Chat
                 _port = FreePort()
                 _server = Process.Start(New ProcessStartInfo("mono", Path.Combine(UI.Folder, "ChatServer.exe") & " " & _port) With {.UseShellExecute = False, .RedirectStandardOutput = True})
                 _server.StandardOutput.ReadLine()
-                AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() _server.Kill()
+                AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() _server.Kill()
             End If
             Return _port
         End Get

@@ -53,4 +53,42 @@ Public Class ChatTests
         End Using
         form.Disconnect()
     End Sub
+
+    <Fact>
+    Public Sub JoinedRoomHasItsTabAndTheServerHasTheUserAndItsCloseItemClosesIt()
+        Dim form = UI.OpenMainWindow()
+        Dim nick = Chat.Unique("me"), name = Chat.Unique("room"), room = L("IwA=") & name
+        Chat.Connect(form, nick)
+        Chat.JoinFromMenu(form, name)
+        Assert.True(form.TabC.TabPages.ContainsKey(room))
+        Using other As New Peer(Chat.Unique("them"))
+            Assert.Contains(nick, other.Members(room))
+        End Using
+        ' The room check of AddChannelTab compares one letter with a hidden literal: the close item goes to MenuItem11.
+        Dim close = form.MenuItem11.MenuItems.Cast(Of MenuItem).Single(Function(item) item.Text = room)
+        close.PerformClick()
+        Assert.False(form.TabC.TabPages.ContainsKey(room))
+        Assert.DoesNotContain(close, form.MenuItem11.MenuItems.Cast(Of MenuItem))
+        form.Disconnect()
+    End Sub
+
+    <Fact>
+    Public Sub DisconnectShowsItInEveryTabAndReconnectRejoinsTheRooms()
+        Dim form = UI.OpenMainWindow()
+        Dim nick = Chat.Unique("me"), name = Chat.Unique("room"), room = L("IwA=") & name
+        Dim gone = L("KgBlXHjTBPVPMTsLleVrHH1LstUeJVMXTcP2CVZHXDDfZRcRIsNrXB==")
+        Chat.Connect(form, nick)
+        Chat.JoinFromMenu(form, name)
+        form.MenuItem2.PerformClick()
+        Assert.Contains(gone, UI.Texts(form.TabC.TabPages(0)))
+        Assert.Contains(gone, Chat.TabTexts(form, room))
+        Assert.False(form.MenuItem4.Enabled Or form.MenuItem17.Enabled Or form.MenuItem20.Enabled Or form.MenuItem3.Enabled)
+        Assert.Equal(L(""), form.MenuItem2.Text)
+        Using other As New Peer(Chat.Unique("them"))
+            Assert.True(UI.WaitFor(Function() Not other.Members(room).Contains(nick)))
+            Chat.Connect(form, nick)
+            Assert.True(UI.WaitFor(Function() other.Members(room).Contains(nick)))
+        End Using
+        form.Disconnect()
+    End Sub
 End Class
