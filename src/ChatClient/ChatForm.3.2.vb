@@ -137,7 +137,7 @@ Partial Public Class ChatForm
 
         Dim tP As PictureBox = DirectCast(sender, PictureBox)
         Dim unm As String
-        unm = tP.Name.ToString.Replace(StringDecoder.Decode(""), "")
+        unm = CType(tP.Tag, String)
         If tP.Enabled = True AndAlso unm.Trim.Length > 1 Then
 
             If _isConnected = False Then
