@@ -20,7 +20,7 @@ Partial Public Class ChatForm
         Dim alto1 As Integer = txtDisplay.Top + 15 : Dim idxcon As Integer = 1
 
         For a As Integer = idxcon To TabC.TabPages.Count - 1
-            If TabC.TabPages(a).Name = "" Then ends = True : areaView = a : Exit For
+            If TabC.TabPages(a).Contains(DCCPanelSend) Then ends = True : areaView = a : Exit For
         Next
 
         If ends = False Then
