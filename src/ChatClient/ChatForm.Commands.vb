@@ -164,6 +164,14 @@ Partial Public Class ChatForm
 
     ''' <summary>A file offer: name, address number, port, size. Its entry and its panel share an index.</summary>
     Private Sub ReceiveFile(ByVal sender As String, ByVal offer As String())
+        Dim entry As New ReceivedFile
+        entry.FileSize = offer(3).Replace(StringDecoder.Decode("AQA="), "")
+        entry.SavedPath = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), offer(0))
+        AppState.AppState.FilesReceivedCount += 1
+        ReDim Preserve AppState.AppState.FilesReceived(AppState.AppState.FilesReceivedCount)
+        AppState.AppState.FilesReceived(AppState.AppState.FilesReceivedCount) = entry
+        entry.Receive(offer(1), offer(2))
+        AddDccTransfer(sender, offer(0))
     End Sub
 
 End Class
