@@ -20,7 +20,7 @@ Public Module UI
             old.TimerWatchUsers.Stop()
             old.TimerStartConn.Stop()
             old.inComingOfflineMessage.Stop()
-            old.Disconnect()
+            If Not old.IsDisposed Then old.Disconnect()
             My.MyProject.Forms.ChatForm = Nothing
         End If
         File.WriteAllLines(Path.Combine(Folder, "friends.txt"), friends)
