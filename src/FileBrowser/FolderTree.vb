@@ -432,7 +432,7 @@ Public Class FolderTree
     End Sub
 
     Private Function GetFullPath(ByVal sPath As String) As String
-        If Not sPath.StartsWith(mSeparartor.ToString()) Then Return mSeparartor & sPath
+        If Not sPath.StartsWith(mSeparartor.ToString()) Then Return RootPath & sPath
         Return sPath
     End Function
 
