@@ -1,0 +1,85 @@
+Public Class OptionsTests
+    <Fact>
+    Public Sub OptionsSetPortForNextConnectAndClassicStyleForNextBubble()
+        Dim form = UI.OpenMainWindow()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim port As Integer = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+        Dim nick = Chat.Unique("opt")
+        Chat.Settings(1, nick)
+        Dim shown As String = Nothing
+        Replies.Answer(Sub(window)
+                           Dim options = DirectCast(window, IrcOptions.OptionsForm)
+                           shown = options.PortText.Text
+                           options.PortText.Text = port.ToString
+                           options.ClassicStyleCheck.Checked = True
+                           options.OkButton.PerformClick()
+                       End Sub)
+        form.MenuItem10.PerformClick()
+        Assert.True(UI.WaitFor(Function() shown IsNot Nothing AndAlso Not Application.OpenForms.OfType(Of IrcOptions.OptionsForm).Any))
+        Assert.Equal("1", shown)
+
+        form.MenuItem2.PerformClick()
+        Assert.True(UI.WaitFor(Function() listener.Pending))
+        Using server As New Peer(listener.AcceptTcpClient(), L("DQA="))
+            server.WaitLine(Function(line) line.Contains(L("IABhACAAYQAgAGEADQAKAE4ASQBDAEsAIAA=") & nick & L("DQAKAA==")))
+            server.Send(":pal " & L("UABSAEkAVgBNAFMARwAgAA==") & nick & L("IAA=") & L("OgA=") & "classic")
+            Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, "pal").Any(Function(t) t.Contains("classic"))))
+            Dim panel = form.TabC.TabPages("pal").Controls.OfType(Of Panel).Single
+            Dim bubble = panel.Controls.Cast(Of Control).Single(Function(c) c.Text.Contains("classic"))
+            ' Only the classic style puts a bubble at the left edge with the full width; the other style moves and narrows it.
+            Assert.Equal(1, bubble.Left)
+            Assert.Equal(panel.ClientRectangle.Width - 20, bubble.Width)
+            form.Disconnect()
+        End Using
+        listener.Stop()
+        AppState.AppState.SaveValue("ShowClassicStyle", "False")
+        AppState.AppState.SettingsFile.Save()
+        AppState.AppState.LoadSettings()
+    End Sub
+
+    <Fact>
+    Public Sub FolderTreeShowsSubfoldersFilesSelectedPathAndCheckedPaths()
+        Dim root As String = Path.Combine(UI.Folder, Chat.Unique("tree")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(root & "b")
+        Directory.CreateDirectory(root & "a")
+        File.WriteAllText(root & "a" & Path.DirectorySeparatorChar & "f.txt", "")
+        File.WriteAllText(root & "a" & Path.DirectorySeparatorChar & "g.log", "")
+        ' The tree borrows the main window's folder and file images, read under empty keys that find nothing here.
+        Dim form = UI.OpenMainWindow()
+        form.FolderClose.Image = New Drawing.Bitmap(16, 16)
+        form.FolderOpen.Image = form.FolderClose.Image
+        form.File.Image = form.FolderClose.Image
+        Dim tree As New FileBrowser.FolderTree With {.RootPath = root, .FileFilter = "*.txt"}
+        Using host As New Form
+            host.Controls.Add(tree)
+            host.Show()
+            tree.ShowFiles = True
+            tree.CheckBoxes = True
+            Dim view = Replies.Find(Of TreeView)(tree).Single
+            Assert.Equal({"a", "b"}, view.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+
+            view.Nodes(0).Checked = True
+            Assert.Equal({"f.txt"}, view.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            Dim txtFile As String = root & "a" & Path.DirectorySeparatorChar & "f.txt"
+            Assert.Equal({root & "a", txtFile}, tree.CheckedPaths.Cast(Of String))
+
+            view.SelectedNode = view.Nodes(0).Nodes(0)
+            Assert.Equal(txtFile, tree.PathText)
+        End Using
+        Directory.Delete(root, True)
+    End Sub
+
+    <Fact>
+    Public Sub InputDialogReturnsTypedTextOnOkAndNothingOnCancel()
+        For Each button As Integer In {0, 1}
+            Dim dialog As New Dialogs.InputDialog
+            Replies.Answer(Sub(window)
+                               Replies.Find(Of TextBox)(window)(0).Text = "typed"
+                               Replies.Find(Of Button)(window)(button).PerformClick()
+                           End Sub)
+            Assert.Equal(If(button = 0, DialogResult.OK, DialogResult.Cancel), dialog.ShowDialog())
+            Assert.Equal(If(button = 0, "typed", ""), dialog.InputText)
+        Next
+    End Sub
+End Class
