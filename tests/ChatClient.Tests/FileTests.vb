@@ -79,9 +79,12 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub ExitDuringATransferStopsIt()
+    Public Sub ExitAsksThenStopsATransferAndSavesTheSettingsWhenRemembered()
         Dim form = OpenFresh(), nick = Chat.Unique("quitter"), name = Chat.Unique("half") & ".bin"
+        AppState.AppState.SaveValue("RememberUser", "True")
         Chat.Connect(form, nick)
+        Dim settings = Path.Combine(UI.Folder, "settings.ini")
+        File.Delete(settings)
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         listener.Start()
         Dim data = Bytes(8000)
@@ -93,6 +96,9 @@ Public Class FileTests
                 Assert.True(UI.WaitFor(Function() AppState.AppState.FilesReceived(1).TransferredBytes = 3000))
                 ' The server link goes first, so that no late disconnect of this window reaches the next test.
                 form.Disconnect()
+                Replies.Answer(Sub(box) Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains("No")).PerformClick())
+                form.MenuItem8.PerformClick()
+                Assert.True(form.Visible And Not File.Exists(settings))
                 ' Under Mono, Application.Exit at the end of the exit path raises Closing again: No to that second
                 ' question keeps the test runner's application from quitting.
                 Replies.Answer(Sub(box)
@@ -106,6 +112,7 @@ Public Class FileTests
         End Using
         listener.Stop()
         Assert.Equal(3000, New FileInfo(Path.Combine(Personal, name)).Length)
+        Assert.Contains("=" & nick, File.ReadAllLines(settings))
         File.Delete(Path.Combine(Personal, name))
     End Sub
 End Class
