@@ -95,7 +95,7 @@ Partial Public Class ChatForm
 
         Dim tP As PictureBox = DirectCast(sender, PictureBox)
         Dim unm As String
-        unm = tP.Name.ToString.Replace(StringDecoder.Decode(""), "")
+        unm = CType(tP.Tag, String)
         If tP.Enabled = True AndAlso unm.Trim.Length > 1 Then
 
             Dim MsgBoxHandler As MsgBoxResult = MsgBox(StringDecoder.Decode("RABvACAAeQBvAHUAIAByAGUAYQBsAHkAIAB3AGEAbgB0ACAAdABvACAAcgBlAG0AbwB2AGUAIAA=") _

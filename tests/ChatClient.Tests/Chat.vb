@@ -62,6 +62,15 @@ Public Module Chat
         Assert.True(UI.WaitFor(Function() TabTexts(form, L("IwA=") & room).Any(Function(t) t.Contains(AppState.AppState.VNick & L("IAA=") & L("IwA=") & room))))
     End Sub
 
+    ''' <summary>Presses on the line of a tab that holds text, as a user opening the chat-line menu.</summary>
+    Public Sub PressLine(ByVal form As ChatClient.ChatForm, ByVal name As String, ByVal text As String)
+        Dim panel = form.TabC.TabPages(name).Controls.OfType(Of Panel).Single
+        Dim bubble = panel.Controls.Cast(Of Control).Single(Function(c) c.Text.Contains(text))
+        ' Mono's ContextMenu.Show waits in a loop of its own until the menu closes: a disposed menu does not open.
+        form.ContextMenuUsers.Dispose()
+        UI.Raise(panel, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, bubble.Left + 1, bubble.Top + 1, 0))
+    End Sub
+
     ''' <summary>The texts shown in the tab whose name is given.</summary>
     Public Function TabTexts(ByVal form As ChatClient.ChatForm, ByVal name As String) As List(Of String)
         Dim page = form.TabC.TabPages.Cast(Of TabPage).FirstOrDefault(Function(p) p.Name = name)

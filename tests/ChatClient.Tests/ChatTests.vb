@@ -40,12 +40,7 @@ Public Class ChatTests
             other.Send(L("UABSAEkAVgBNAFMARwAgAA==") & room & L("IAA=") & L("OgA=") & "hello room")
             Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, room).Any(Function(t) t.Contains("hello room"))))
 
-            Dim panel = form.TabC.TabPages(room).Controls.OfType(Of Panel).Single
-            Dim bubble = panel.Controls.Cast(Of Control).Single(Function(c) c.Text.Contains("hello room"))
-            Dim press = GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-            ' Mono's ContextMenu.Show waits in a loop of its own until the menu closes: a disposed menu does not open.
-            form.ContextMenuUsers.Dispose()
-            press.Invoke(panel, {New MouseEventArgs(MouseButtons.Left, 1, bubble.Left + 1, bubble.Top + 1, 0)})
+            Chat.PressLine(form, room, "hello room")
             Assert.Equal(L("VABhAGwAawAgAHQAbwAgAA==") & other.Nick, form.MenuItem13.Text)
 
             other.Send(L("UABSAEkAVgBNAFMARwAgAA==") & nick & L("IAA=") & L("OgA=") & "just you")

@@ -36,8 +36,7 @@ Public Class FileTests
                                               End Sub)
                                Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains("Yes")).PerformClick()
                            End Sub)
-            Dim click = GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-            click.Invoke(AppState.AppState.BusyIcons(1), {EventArgs.Empty})
+            UI.Raise(AppState.AppState.BusyIcons(1), "OnClick", EventArgs.Empty)
 
             Dim fields = other.WaitLine(Function(line) line.Contains(L("IAA6AAEARABDAEMAIABTAEUATgBEACAA"))).Split(
                 {L("IAA6AAEARABDAEMAIABTAEUATgBEACAA")}, StringSplitOptions.None)(1).Split({L("IAA=")}, StringSplitOptions.None)

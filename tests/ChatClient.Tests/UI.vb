@@ -30,6 +30,11 @@ Public Module UI
         Return form
     End Function
 
+    ''' <summary>Raises a control's event as a user's click or press would (OnClick, OnMouseDown).</summary>
+    Public Sub Raise(ByVal target As Control, ByVal method As String, ByVal args As EventArgs)
+        GetType(Control).GetMethod(method, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(target, {args})
+    End Sub
+
     ''' <summary>The texts of the controls under a control, its own included.</summary>
     Public Function Texts(ByVal root As Control) As List(Of String)
         Dim found As New List(Of String) From {root.Text}

@@ -1,0 +1,94 @@
+''' <summary>The friends tab: on line and off line, an entry's buttons, removing, and the chat-line menu.</summary>
+Public Class FriendTests
+    Private Shared ReadOnly Friends As String = Path.Combine(UI.Folder, "friends.txt")
+
+    ''' <summary>The friends' names in the order the tab shows them.</summary>
+    Private Shared Function Shown() As String()
+        Return Enumerable.Range(1, AppState.AppState.FriendCount).Select(Function(i) AppState.AppState.FriendLinks(i).Text).ToArray
+    End Function
+
+    Private Shared Function Entry(ByVal name As String) As Integer
+        Return Array.IndexOf(Shown(), name) + 1
+    End Function
+
+    Private Shared Sub Click(ByVal answer As String)
+        Replies.Answer(Sub(box) Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains(answer)).PerformClick())
+    End Sub
+
+    <Fact>
+    Public Sub FriendComingOnLineAndGoingOffLineMovesBetweenTheGroups()
+        Dim pal As New Peer(Chat.Unique("pal"))
+        Dim form = UI.OpenMainWindow("nobody", pal.Nick)
+        Assert.Equal({"nobody", pal.Nick}, Shown())
+        Chat.Connect(form, Chat.Unique("me"))
+        Assert.True(UI.WaitFor(Function() Shown()(0) = pal.Nick))
+        Assert.Contains(form.LabelTitleMainOn, form.FriendsPanelMain.Controls.Cast(Of Control))
+        pal.Dispose()
+        ' TimerWatchUsers asks again every 15 seconds: its ticks are raised here at once.
+        Dim poll = GetType(Windows.Forms.Timer).GetMethod("OnTick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Assert.True(UI.WaitFor(Function()
+                                   poll.Invoke(form.TimerWatchUsers, {EventArgs.Empty})
+                                   Return UI.WaitFor(Function() Shown()(0) = "nobody", 1)
+                               End Function))
+        Assert.DoesNotContain(form.LabelTitleMainOn, form.FriendsPanelMain.Controls.Cast(Of Control))
+        form.Disconnect()
+    End Sub
+
+    <Fact>
+    Public Sub EntryExpandsAndItsButtonsTalkAndAskWhoTheFriendIs()
+        Using pal As New Peer(Chat.Unique("pal"))
+            Dim form = UI.OpenMainWindow("ghost", pal.Nick)
+            Chat.Connect(form, Chat.Unique("me"))
+            Assert.True(UI.WaitFor(Function() AppState.AppState.IsUserOnline(pal.Nick) And AppState.AppState.AllowOfflineMessages))
+            Dim at = Entry(pal.Nick)
+            form.TabC.SelectedTab = CType(form.FriendsPanelMain.Parent, TabPage)
+            UI.Raise(AppState.AppState.OfflineIcons(at), "OnClick", EventArgs.Empty)
+            Assert.True(AppState.AppState.StatusPanels(at).Visible)
+
+            UI.Raise(AppState.AppState.age(at), "OnClick", EventArgs.Empty)
+            Assert.Equal(pal.Nick, form.TabC.SelectedTab.Name)
+
+            Dim asked As Boolean = False
+            Replies.Answer(Sub(box)
+                               asked = True
+                               Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains("No")).PerformClick()
+                           End Sub)
+            UI.Raise(AppState.AppState.age(Entry("ghost")), "OnClick", EventArgs.Empty)
+            Assert.True(asked And Not form.TabC.TabPages.ContainsKey("ghost"))
+
+            UI.Raise(AppState.AppState.OnlineIcons(at), "OnClick", EventArgs.Empty)
+            Assert.True(UI.WaitFor(Function() form.TabC.SelectedIndex = 0 AndAlso
+                                       UI.Texts(form.TabC.TabPages(0)).Any(Function(t) t.Contains(pal.Nick & L("IAA=") & "127.0.0.1"))))
+            form.Disconnect()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RemovingAFriendAsksThenRewritesTheFileAndTheTab()
+        Dim form = UI.OpenMainWindow("keep", "drop")
+        Click("Yes")
+        UI.Raise(AppState.AppState.StatusIcons(Entry("drop")), "OnClick", EventArgs.Empty)
+        Assert.Equal({"keep"}, File.ReadAllLines(Friends))
+        Assert.Equal({"keep"}, Shown())
+    End Sub
+
+    <Fact>
+    Public Sub ChatLineMenuRemovesAFriendAndItsAddBranchIsNeverTaken()
+        Using pal As New Peer(Chat.Unique("pal"))
+            Dim form = UI.OpenMainWindow(pal.Nick)
+            Dim nick = Chat.Unique("me")
+            Chat.Connect(form, nick)
+            pal.Send(L("UABSAEkAVgBNAFMARwAgAA==") & nick & L("IAA=") & L("OgA=") & "hi friend")
+            Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, pal.Nick).Any(Function(t) t.Contains("hi friend"))))
+            Chat.PressLine(form, pal.Nick, "hi friend")
+            Assert.Equal(L("UgBlAG0AbwB2AGUAIAA=") & pal.Nick & L("IABmAHIAbwBtACAARgByAGkAZQBuAGQAcwA="), form.MenuItem16.Text)
+            form.MenuItem16.PerformClick()
+            Assert.Empty(File.ReadAllLines(Friends))
+            Assert.Equal(L("QQBkAGQAIAA=") & pal.Nick & L("IAB0AG8AIABGAHIAaQBlAG4AZABzAA=="), form.MenuItem16.Text)
+            ' The add branch compares the text's first three letters with a longer hidden literal: the remove branch runs again.
+            form.MenuItem16.PerformClick()
+            Assert.Empty(File.ReadAllLines(Friends))
+            form.Disconnect()
+        End Using
+    End Sub
+End Class
