@@ -43,6 +43,18 @@ Public Class ChatTests
             Chat.PressLine(form, room, "hello room")
             Assert.Equal(L("VABhAGwAawAgAHQAbwAgAA==") & other.Nick, form.MenuItem13.Text)
 
+            ' The Send item stays behind the registration, which refuses: sending is tried through DisplayServerLine.
+            form.TxtSend.Text = "from the send item"
+            Dim refused As Boolean = False
+            Replies.Answer(Sub(registration)
+                               refused = TypeOf registration Is RegistrationApp.RegistrationForm
+                               registration.Close()
+                           End Sub)
+            form.MenuItem3.PerformClick()
+            Assert.True(refused)
+            form.DisplayServerLine(L("UABSAEkAVgBNAFMARwAgAA==") & room & L("IAA="), L("OgA=") & "from me")
+            Assert.EndsWith("from me", other.WaitLine(Function(line) line.StartsWith(":" & nick & " ")))
+
             other.Send(L("UABSAEkAVgBNAFMARwAgAA==") & nick & L("IAA=") & L("OgA=") & "just you")
             Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, other.Nick).Any(Function(t) t.Contains("just you"))))
         End Using
