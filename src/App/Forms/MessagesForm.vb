@@ -16,7 +16,7 @@ Namespace App.Forms
             Try
                 For i = 1 To UBound(AppState.AppState.AllMessages)
                     Try
-                        If Not AppState.AppState.AllMessages(i).MessageDeleted Or AppState.AppState.AllMessages(i).Message.Trim.Length > 0 Then
+                        If Not AppState.AppState.AllMessages(i).MessageDeleted And AppState.AppState.AllMessages(i).Message.Trim.Length > 0 Then
                             Dim itmu As New ListViewItem
                             If AppState.AppState.AllMessages(i).MessageWasRead = True Then itmu.BackColor = Color.LightSkyBlue
                             itmu.Text = AppState.AppState.AllMessages(i).FolderName
