@@ -403,6 +403,7 @@ Partial Public Class ChatForm
         Me.PicnewMessage.Name = StringDecoder.da("")
         Me.PicnewMessage.Size = New System.Drawing.Size(21, 19)
         Me.PicnewMessage.Visible = False
+        Me.PicnewMessage.Tag = StringDecoder.da("aABpAGQAZQA=")
         '
         'PicnewMessage2
         '
