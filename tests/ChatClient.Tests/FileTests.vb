@@ -32,9 +32,9 @@ Public Class FileTests
             Replies.Answer(Sub(box)
                                Replies.Answer(Sub(dialog)
                                                   Replies.Find(Of ComboBox)(dialog).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                                                  Replies.Find(Of Button)(dialog).First(Function(b) b.Text.Contains("Open")).PerformClick()
+                                                  Replies.Press(dialog, "Open")
                                               End Sub)
-                               Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains("Yes")).PerformClick()
+                               Replies.Press(box, "Yes")
                            End Sub)
             UI.Raise(AppState.AppState.BusyIcons(1), "OnClick", EventArgs.Empty)
 
@@ -95,14 +95,14 @@ Public Class FileTests
                 Assert.True(UI.WaitFor(Function() AppState.AppState.FilesReceived(1).TransferredBytes = 3000))
                 ' The server link goes first, so that no late disconnect of this window reaches the next test.
                 form.Disconnect()
-                Replies.Answer(Sub(box) Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains("No")).PerformClick())
+                Replies.Answer(Sub(box) Replies.Press(box, "No"))
                 form.MenuItem8.PerformClick()
                 Assert.True(form.Visible And Not File.Exists(settings))
                 ' Under Mono, Application.Exit at the end of the exit path raises Closing again: No to that second
                 ' question keeps the test runner's application from quitting.
                 Replies.Answer(Sub(box)
-                                   Replies.Answer(Sub(again) Replies.Find(Of Button)(again).First(Function(b) b.Text.Contains("No")).PerformClick())
-                                   Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains("Yes")).PerformClick()
+                                   Replies.Answer(Sub(again) Replies.Press(again, "No"))
+                                   Replies.Press(box, "Yes")
                                End Sub)
                 form.MenuItem8.PerformClick()
                 served.GetStream.ReadTimeout = 5000

@@ -11,10 +11,6 @@ Public Class FriendTests
         Return Array.IndexOf(Shown(), name) + 1
     End Function
 
-    Private Shared Sub Click(ByVal answer As String)
-        Replies.Answer(Sub(box) Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains(answer)).PerformClick())
-    End Sub
-
     <Fact>
     Public Sub FriendComingOnLineAndGoingOffLineMovesBetweenTheGroups()
         Dim pal As New Peer(Chat.Unique("pal"))
@@ -51,7 +47,7 @@ Public Class FriendTests
             Dim asked As Boolean = False
             Replies.Answer(Sub(box)
                                asked = True
-                               Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains("No")).PerformClick()
+                               Replies.Press(box, "No")
                            End Sub)
             UI.Raise(AppState.AppState.age(Entry("ghost")), "OnClick", EventArgs.Empty)
             Assert.True(asked And Not form.TabC.TabPages.ContainsKey("ghost"))
@@ -66,7 +62,7 @@ Public Class FriendTests
     <Fact>
     Public Sub RemovingAFriendAsksThenRewritesTheFileAndTheTab()
         Dim form = UI.OpenMainWindow("keep", "drop")
-        Click("Yes")
+        Replies.Answer(Sub(box) Replies.Press(box, "Yes"))
         UI.Raise(AppState.AppState.StatusIcons(Entry("drop")), "OnClick", EventArgs.Empty)
         Assert.Equal({"keep"}, File.ReadAllLines(Friends))
         Assert.Equal({"keep"}, Shown())

@@ -29,8 +29,8 @@ Public Class MessageTests
             first.Selected = True
             Dim shown As String = Nothing
             Replies.Answer(Sub(box)
-                               shown = BoxText(box)
-                               Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains("OK")).PerformClick()
+                               shown = Replies.BoxText(box)
+                               Replies.Press(box, "OK")
                            End Sub)
             list.MenuItem2.PerformClick()
             Assert.True(UI.WaitFor(Function() shown IsNot Nothing))
@@ -43,8 +43,8 @@ Public Class MessageTests
             second.Selected = True
             shown = Nothing
             Replies.Answer(Sub(box)
-                               shown = BoxText(box)
-                               Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains("Yes")).PerformClick()
+                               shown = Replies.BoxText(box)
+                               Replies.Press(box, "Yes")
                            End Sub)
             list.MenuItem3.PerformClick()
             Assert.Equal(L(""), shown)
@@ -74,8 +74,8 @@ Public Class MessageTests
             server.WaitLine(Function(line) line = L("TQBFAE0ATwBTAEUAUgBWACAATABJAFMAVAA="))
             Dim shown As String = Nothing
             Replies.Answer(Sub(box)
-                               shown = BoxText(box)
-                               Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains("OK")).PerformClick()
+                               shown = Replies.BoxText(box)
+                               Replies.Press(box, "OK")
                            End Sub)
             form.MenuItem20.PerformClick()
             Assert.Equal(L("UwBlAHIAdgBlAHIAIABkAG8AZQBzACAAbgBvAHQAIABzAHUAcABwAG8AcgB0ACAAbwBmAGYAbABpAG4AZQAgAG0AZQBzAHMAYQBnAGUAcwA="), shown)
@@ -84,9 +84,4 @@ Public Class MessageTests
         End Using
         listener.Stop()
     End Sub
-
-    ''' <summary>The text of a MsgBox: Mono's message box draws it and keeps it in a field of its own.</summary>
-    Private Shared Function BoxText(ByVal box As Form) As String
-        Return CStr(box.GetType.GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box))
-    End Function
 End Class

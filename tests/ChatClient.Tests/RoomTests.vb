@@ -73,8 +73,8 @@ Public Class RoomTests
                            search = DirectCast(window, RoomSearchForm)
                            search.TextNums.Text = "many"
                            Replies.Answer(Sub(box)
-                                              message = CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box))
-                                              Replies.Find(Of Button)(box).First(Function(b) b.Text.Contains("OK")).PerformClick()
+                                              message = Replies.BoxText(box)
+                                              Replies.Press(box, "OK")
                                           End Sub)
                            search.OkButton.PerformClick()
                        End Sub)

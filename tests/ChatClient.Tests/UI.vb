@@ -63,6 +63,16 @@ Public Module Replies
         timer.Start()
     End Sub
 
+    ''' <summary>Clicks the button of a window whose text holds answer (a MsgBox's Yes, No or OK).</summary>
+    Public Sub Press(ByVal box As Form, ByVal answer As String)
+        Find(Of Button)(box).First(Function(b) b.Text.Contains(answer)).PerformClick()
+    End Sub
+
+    ''' <summary>The text of a MsgBox: Mono's message box draws it and keeps it in a field of its own.</summary>
+    Public Function BoxText(ByVal box As Form) As String
+        Return CStr(box.GetType.GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box))
+    End Function
+
     ''' <summary>The buttons and boxes of a window, to read and click.</summary>
     Public Function Find(Of T As Control)(ByVal root As Control) As List(Of T)
         Dim found As New List(Of T)
