@@ -420,6 +420,7 @@ Partial Public Class ChatForm
         AppState.AppState.SettingsFile.SaveOnDispose = True
 
         AppState.AppState.SettingsFile.Dispose()
+        RemoveHandler Me.Closing, AddressOf ChatForm_Closing ' Mono's Application.Exit closes this form again: ask once
         Application.Exit()
 
     End Sub

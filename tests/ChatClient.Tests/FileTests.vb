@@ -98,12 +98,7 @@ Public Class FileTests
                 Replies.Answer(Sub(box) Replies.Press(box, "No"))
                 form.MenuItem8.PerformClick()
                 Assert.True(form.Visible And Not File.Exists(settings))
-                ' Under Mono, Application.Exit at the end of the exit path raises Closing again: No to that second
-                ' question keeps the test runner's application from quitting.
-                Replies.Answer(Sub(box)
-                                   Replies.Answer(Sub(again) Replies.Press(again, "No"))
-                                   Replies.Press(box, "Yes")
-                               End Sub)
+                Replies.Answer(Sub(box) Replies.Press(box, "Yes"))
                 form.MenuItem8.PerformClick()
                 served.GetStream.ReadTimeout = 5000
                 Assert.Equal(0, served.GetStream.Read(data, 0, 1))
