@@ -15,10 +15,15 @@ Public Class FileTests
         Return data
     End Function
 
-    ''' <summary>The offer line as TimerEvents_Tick builds it, from a peer listening on 127.0.0.1.</summary>
-    Private Shared Function Offer(ByVal nick As String, ByVal name As String, ByVal port As Integer, ByVal size As Integer) As String
-        Return L("UABSAEkAVgBNAFMARwAgAA==") & nick & L("IAA6AAEARABDAEMAIABTAEUATgBEACAA") & name & L("IAA=") &
-            AppState.AppState.AddressToNumber("127.0.0.1") & L("IAA=") & port & L("IAA=") & size & L("AQA=")
+    ''' <summary>other offers nick a file, as TimerEvents_Tick builds the offer, served from 127.0.0.1: the link the client makes to it.</summary>
+    Private Shared Function Offered(ByVal other As Peer, ByVal nick As String, ByVal name As String, ByVal size As Integer) As Net.Sockets.TcpClient
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        other.Send(L("UABSAEkAVgBNAFMARwAgAA==") & nick & L("IAA6AAEARABDAEMAIABTAEUATgBEACAA") & name & L("IAA=") &
+            AppState.AppState.AddressToNumber("127.0.0.1") & L("IAA=") & CType(listener.LocalEndpoint, Net.IPEndPoint).Port & L("IAA=") & size & L("AQA="))
+        Assert.True(UI.WaitFor(Function() listener.Pending))
+        Offered = listener.AcceptTcpClient()
+        listener.Stop()
     End Function
 
     <Fact>
@@ -59,19 +64,14 @@ Public Class FileTests
     Public Sub OfferedFileIsSavedAndItsBarEndsInTheViewLink()
         Dim form = OpenFresh(), nick = Chat.Unique("getter"), name = Chat.Unique("got") & ".bin"
         Chat.Connect(form, nick)
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
         Dim data = Bytes(7000)
         Using other As New Peer(Chat.Unique("sender"))
-            other.Send(Offer(nick, name, CType(listener.LocalEndpoint, Net.IPEndPoint).Port, data.Length))
-            Assert.True(UI.WaitFor(Function() listener.Pending))
-            Using served = listener.AcceptTcpClient()
+            Using served = Offered(other, nick, name, data.Length)
                 served.GetStream.Write(data, 0, data.Length)
                 Assert.True(UI.WaitFor(Function() Replies.Find(Of LinkLabel)(form.DCCPanel).Single.Visible))
                 Assert.Equal(100, Replies.Find(Of ProgressBar)(form.DCCPanel).Single.Value)
             End Using
         End Using
-        listener.Stop()
         Assert.Equal(data, File.ReadAllBytes(Path.Combine(Personal, name)))
         File.Delete(Path.Combine(Personal, name))
         form.Disconnect()
@@ -84,13 +84,9 @@ Public Class FileTests
         Chat.Connect(form, nick)
         Dim settings = Path.Combine(UI.Folder, "settings.ini")
         File.Delete(settings)
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
         Dim data = Bytes(8000)
         Using other As New Peer(Chat.Unique("sender"))
-            other.Send(Offer(nick, name, CType(listener.LocalEndpoint, Net.IPEndPoint).Port, data.Length))
-            Assert.True(UI.WaitFor(Function() listener.Pending))
-            Using served = listener.AcceptTcpClient()
+            Using served = Offered(other, nick, name, data.Length)
                 served.GetStream.Write(data, 0, 3000)
                 Assert.True(UI.WaitFor(Function() AppState.AppState.FilesReceived(1).TransferredBytes = 3000))
                 ' The server link goes first, so that no late disconnect of this window reaches the next test.
@@ -104,7 +100,6 @@ Public Class FileTests
                 Assert.Equal(0, served.GetStream.Read(data, 0, 1))
             End Using
         End Using
-        listener.Stop()
         Assert.Equal(3000, New FileInfo(Path.Combine(Personal, name)).Length)
         Assert.Contains("=" & nick, File.ReadAllLines(settings))
         File.Delete(Path.Combine(Personal, name))
