@@ -27,27 +27,19 @@ Public Class MessageTests
             Dim first = list.Messages.Items(0)
             first.Focused = True
             first.Selected = True
-            Dim shown As String = Nothing
-            Replies.Answer(Sub(box)
-                               shown = Replies.BoxText(box)
-                               Replies.Press(box, "OK")
-                           End Sub)
+            Dim shown = Replies.AnswerBox("OK")
             list.MenuItem2.PerformClick()
-            Assert.True(UI.WaitFor(Function() shown IsNot Nothing))
-            Assert.Equal("first note", shown)
+            Assert.True(UI.WaitFor(Function() shown.Value IsNot Nothing))
+            Assert.Equal("first note", shown.Value)
             Assert.Equal(Drawing.Color.LightSkyBlue, first.BackColor)
             Assert.True(form.PicnewMessage.Visible)
 
             Dim second = list.Messages.Items(1)
             second.Focused = True
             second.Selected = True
-            shown = Nothing
-            Replies.Answer(Sub(box)
-                               shown = Replies.BoxText(box)
-                               Replies.Press(box, "Yes")
-                           End Sub)
+            shown = Replies.AnswerBox("Yes")
             list.MenuItem3.PerformClick()
-            Assert.Equal(L(""), shown)
+            Assert.Equal(L(""), shown.Value)
             Assert.True(list.IsDisposed)
             Dim after = Application.OpenForms.OfType(Of App.Forms.MessagesForm).Single
             Assert.Equal({other.Nick}, after.Messages.Items.Cast(Of ListViewItem).Select(Function(row) row.Text))
@@ -72,13 +64,9 @@ Public Class MessageTests
             server.WaitLine(Function(line) line.EndsWith(nick & L("DQAKAA==")))
             server.Send(":srv " & L("VQBTAEUAUgAgAA==") & nick)
             server.WaitLine(Function(line) line = L("TQBFAE0ATwBTAEUAUgBWACAATABJAFMAVAA="))
-            Dim shown As String = Nothing
-            Replies.Answer(Sub(box)
-                               shown = Replies.BoxText(box)
-                               Replies.Press(box, "OK")
-                           End Sub)
+            Dim shown = Replies.AnswerBox("OK")
             form.MenuItem20.PerformClick()
-            Assert.Equal(L("UwBlAHIAdgBlAHIAIABkAG8AZQBzACAAbgBvAHQAIABzAHUAcABwAG8AcgB0ACAAbwBmAGYAbABpAG4AZQAgAG0AZQBzAHMAYQBnAGUAcwA="), shown)
+            Assert.Equal(L("UwBlAHIAdgBlAHIAIABkAG8AZQBzACAAbgBvAHQAIABzAHUAcABwAG8AcgB0ACAAbwBmAGYAbABpAG4AZQAgAG0AZQBzAHMAYQBnAGUAcwA="), shown.Value)
             Assert.Empty(Application.OpenForms.OfType(Of App.Forms.MessagesForm))
             form.Disconnect()
         End Using

@@ -68,19 +68,16 @@ Public Class RoomTests
     Public Sub SearchWithACountThatIsNotANumberSaysSoAndSendsNothing()
         Dim form = UI.OpenMainWindow()
         Chat.Connect(form, Chat.Unique("me"))
-        Dim message As String = Nothing, search As RoomSearchForm = Nothing
+        Dim message As Runtime.CompilerServices.StrongBox(Of String) = Nothing, search As RoomSearchForm = Nothing
         Replies.Answer(Sub(window)
                            search = DirectCast(window, RoomSearchForm)
                            search.TextNums.Text = "many"
-                           Replies.Answer(Sub(box)
-                                              message = Replies.BoxText(box)
-                                              Replies.Press(box, "OK")
-                                          End Sub)
+                           message = Replies.AnswerBox("OK")
                            search.OkButton.PerformClick()
                        End Sub)
         form.MenuItem17.PerformClick()
-        Assert.True(UI.WaitFor(Function() message IsNot Nothing))
-        Assert.Equal(L("UABsAGUAYQBzAGUAIAB1AHMAZQAgAG8AbgBsAHkAIABuAHUAbQBiAGUAcgBzACAAbwByACAAZQBtAHAAdAB5ACAAZgBpAGUAbABkAC4A"), message)
+        Assert.True(UI.WaitFor(Function() message IsNot Nothing AndAlso message.Value IsNot Nothing))
+        Assert.Equal(L("UABsAGUAYQBzAGUAIAB1AHMAZQAgAG8AbgBsAHkAIABuAHUAbQBiAGUAcgBzACAAbwByACAAZQBtAHAAdAB5ACAAZgBpAGUAbABkAC4A"), message.Value)
         Assert.Equal("", search.TextNums.Text)
         Assert.True(search.Visible)
         Assert.False(AppState.AppState.vc)

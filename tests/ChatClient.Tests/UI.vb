@@ -68,6 +68,16 @@ Public Module Replies
         Find(Of Button)(box).First(Function(b) b.Text.Contains(answer)).PerformClick()
     End Sub
 
+    ''' <summary>Answers the next MsgBox with the button whose text holds button; the box's text comes back in Value.</summary>
+    Public Function AnswerBox(ByVal button As String) As Runtime.CompilerServices.StrongBox(Of String)
+        Dim shown As New Runtime.CompilerServices.StrongBox(Of String)
+        Answer(Sub(box)
+                   shown.Value = BoxText(box)
+                   Press(box, button)
+               End Sub)
+        Return shown
+    End Function
+
     ''' <summary>The text of a MsgBox: Mono's message box draws it and keeps it in a field of its own.</summary>
     Public Function BoxText(ByVal box As Form) As String
         Return CStr(box.GetType.GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box))
