@@ -293,14 +293,14 @@ Partial Public Class ChatForm
                 Dim ivx As Integer = 0
 
                 For ivx = 1 To UBound(Me._chatLabels)
-                    If Me._chatLabels(ivx).Tag.ToString.ToLower = clicked.Text Then
+                    If Me._chatLabels(ivx).Tag.ToString.ToLower = clicked.Text.ToLower Then
                         Me._chatLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _pictureCount
                         Me._chatLabels(ivx).Dispose()
                     End If
                 Next
 
                 For ivx = 1 To UBound(Me._chatPanels)
-                    If Me._chatPanels(ivx).Name.ToLower = clicked.Text Then
+                    If Me._chatPanels(ivx).Name.ToLower = clicked.Text.ToLower Then
                         Me._chatPanels(ivx).Name = StringDecoder.Decode("") & Me._chatPanels(ivx).Name & _pictureCount
                         Me._chatPanels(ivx).Dispose()
                         Exit For
@@ -347,14 +347,14 @@ Partial Public Class ChatForm
                     TabC.TabPages(i).Text = StringDecoder.Decode("") & TabC.TabPages(i).Text & _pictureCount
                     Dim ivx As Integer = 0
                     For ivx = 1 To UBound(Me._chatLabels)
-                        If Me._chatLabels(ivx).Tag.ToString.ToLower = Slc.Text Then
+                        If Me._chatLabels(ivx).Tag.ToString.ToLower = Slc.Text.ToLower Then
                             Me._chatLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _pictureCount
                             Me._chatLabels(ivx).Dispose()
                         End If
                     Next
 
                     For ivx = 1 To UBound(Me._chatPanels)
-                        If Me._chatPanels(ivx).Name.ToLower = Slc.Text Then
+                        If Me._chatPanels(ivx).Name.ToLower = Slc.Text.ToLower Then
                             Me._chatPanels(ivx).Name = StringDecoder.Decode("") & Me._chatPanels(ivx).Name & _pictureCount
                             Me._chatPanels(ivx).Dispose()
                             Exit For
@@ -627,7 +627,7 @@ Partial Public Class ChatForm
             If _isConnected = True Then
                 MenuItem5.Enabled = True : MenuItem3.Enabled = True
 
-                If mnu5.Substring(0, 1) = StringDecoder.Decode("IwA=") Then
+                If mnu5.StartsWith(StringDecoder.Decode("IwA=")) Then
                     MenuItem5.Enabled = True
                     MenuItem5.Text = StringDecoder.Decode("TABpAHMAdAAgAA==") & mnu5 & StringDecoder.Decode("IABVAHMAZQByAHMA")
                 Else

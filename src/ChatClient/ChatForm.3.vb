@@ -205,6 +205,7 @@ Partial Public Class ChatForm
 
 
             target.Controls.Add(lblR)
+            If found Then AddHandler lblR.MouseDown, Sub(s, m) OnChannelMouseDown(target, New MouseEventArgs(m.Button, m.Clicks, m.X + lblR.Left, m.Y + lblR.Top, m.Delta))
 
             If usedHeight = 0 Then
 
@@ -387,7 +388,7 @@ Partial Public Class ChatForm
 
         AddHandler _chatPanels(_channelCount).MouseDown, AddressOf Me.OnChannelMouseDown
 
-        If channel.Substring(0, 1) = v.StringDecoder.da("IwA=") Then
+        If channel.StartsWith(v.StringDecoder.da("IwA=")) Then
             MenuItemPls(channel, True)
         Else
             MenuItemPls1(channel, True)

@@ -33,7 +33,7 @@ Partial Public Class ChatForm
     End Sub
     Private Sub HandleFriendMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         Dim tFName As String
-        If MenuItem16.Text.Substring(0, 3) = StringDecoder.Decode("QQBkAGQA") Then
+        If MenuItem16.Text.StartsWith(StringDecoder.Decode("QQBkAGQA")) Then
             Dim itf As Integer = UBound(AppState.Contacts) + 1
             ReDim Preserve AppState.Contacts(itf)
             tFName = MenuItem16.Text.Replace(StringDecoder.Decode("QQBkAGQAIAA="), "").Replace(StringDecoder.Decode("IAB0AG8AIABGAHIAaQBlAG4AZABzAA=="), "")

@@ -68,7 +68,7 @@ Public Module Chat
         Dim bubble = panel.Controls.Cast(Of Control).Single(Function(c) c.Text.Contains(text))
         ' Mono's ContextMenu.Show waits in a loop of its own until the menu closes: a disposed menu does not open.
         form.ContextMenuUsers.Dispose()
-        UI.Raise(panel, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, bubble.Left + 1, bubble.Top + 1, 0))
+        UI.Raise(bubble, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
     End Sub
 
     ''' <summary>The texts shown in the tab whose name is given.</summary>

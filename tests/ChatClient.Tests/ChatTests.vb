@@ -34,7 +34,7 @@ Public Class ChatTests
         Dim nick = Chat.Unique("me"), name = Chat.Unique("talk"), room = L("IwA=") & name
         Chat.Connect(form, nick)
         Chat.JoinFromMenu(form, name)
-        Using other As New Peer(Chat.Unique("them"))
+        Using other As New Peer(Chat.Unique("Them"))
             other.Send(room)
             other.WaitLine(Function(line) line = ":" & other.Nick & " " & room)
             other.Send(L("UABSAEkAVgBNAFMARwAgAA==") & room & L("IAA=") & L("OgA=") & "hello room")
@@ -42,6 +42,9 @@ Public Class ChatTests
 
             Chat.PressLine(form, room, "hello room")
             Assert.Equal(L("VABhAGwAawAgAHQAbwAgAA==") & other.Nick, form.MenuItem13.Text)
+            Assert.True(form.MenuItem13.Enabled)
+            form.MenuItem13.PerformClick()
+            Assert.Equal(other.Nick, form.TabC.SelectedTab.Name)
 
             ' The Send item stays behind the registration, which refuses: sending is tried through DisplayServerLine.
             form.TxtSend.Text = "from the send item"
@@ -57,12 +60,20 @@ Public Class ChatTests
 
             other.Send(L("UABSAEkAVgBNAFMARwAgAA==") & nick & L("IAA=") & L("OgA=") & "just you")
             Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, other.Nick).Any(Function(t) t.Contains("just you"))))
+
+            ' A private tab closed from MenuItem11 opens again with the nick's next message.
+            Dim close = form.MenuItem11.MenuItems.Cast(Of MenuItem).Single(Function(item) item.Text = other.Nick)
+            Assert.True(form.MenuItem11.Enabled And close.Enabled)
+            close.PerformClick()
+            Assert.False(form.TabC.TabPages.ContainsKey(other.Nick))
+            other.Send(L("UABSAEkAVgBNAFMARwAgAA==") & nick & L("IAA=") & L("OgA=") & "once more")
+            Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, other.Nick).Any(Function(t) t.Contains("once more"))))
         End Using
         form.Disconnect()
     End Sub
 
     <Fact>
-    Public Sub JoinedRoomHasItsTabAndTheServerHasTheUserAndItsCloseItemClosesIt()
+    Public Sub JoinedRoomHasItsTabAndItsLeaveItemLeavesAndJoiningAgainOpensItAgain()
         Dim form = UI.OpenMainWindow()
         Dim nick = Chat.Unique("me"), name = Chat.Unique("room"), room = L("IwA=") & name
         Chat.Connect(form, nick)
@@ -70,12 +81,14 @@ Public Class ChatTests
         Assert.True(form.TabC.TabPages.ContainsKey(room))
         Using other As New Peer(Chat.Unique("them"))
             Assert.Contains(nick, other.Members(room))
+            Dim leave = form.MenuItem9.MenuItems.Cast(Of MenuItem).Single(Function(item) item.Text = room)
+            Assert.True(form.MenuItem9.Enabled And leave.Enabled)
+            leave.PerformClick()
+            Assert.False(form.TabC.TabPages.ContainsKey(room))
+            Assert.DoesNotContain(leave, form.MenuItem9.MenuItems.Cast(Of MenuItem))
+            Assert.True(UI.WaitFor(Function() Not other.Members(room).Contains(nick)))
         End Using
-        ' The room check of AddChannelTab compares one letter with a hidden literal: the close item goes to MenuItem11.
-        Dim close = form.MenuItem11.MenuItems.Cast(Of MenuItem).Single(Function(item) item.Text = room)
-        close.PerformClick()
-        Assert.False(form.TabC.TabPages.ContainsKey(room))
-        Assert.DoesNotContain(close, form.MenuItem11.MenuItems.Cast(Of MenuItem))
+        Chat.JoinFromMenu(form, name)
         form.Disconnect()
     End Sub
 

@@ -69,21 +69,24 @@ Public Class FriendTests
     End Sub
 
     <Fact>
-    Public Sub ChatLineMenuRemovesAFriendAndItsAddBranchIsNeverTaken()
+    Public Sub ChatLineMenuAddsAUserAsFriendAndRemovesAFriend()
         Using pal As New Peer(Chat.Unique("pal"))
-            Dim form = UI.OpenMainWindow(pal.Nick)
+            Dim form = UI.OpenMainWindow()
             Dim nick = Chat.Unique("me")
             Chat.Connect(form, nick)
-            pal.Send(L("UABSAEkAVgBNAFMARwAgAA==") & nick & L("IAA=") & L("OgA=") & "hi friend")
-            Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, pal.Nick).Any(Function(t) t.Contains("hi friend"))))
-            Chat.PressLine(form, pal.Nick, "hi friend")
+            pal.Send(L("UABSAEkAVgBNAFMARwAgAA==") & nick & L("IAA=") & L("OgA=") & "hi stranger")
+            Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, pal.Nick).Any(Function(t) t.Contains("hi stranger"))))
+            Chat.PressLine(form, pal.Nick, "hi stranger")
+            Assert.Equal(L("QQBkAGQAIAA=") & pal.Nick & L("IAB0AG8AIABGAHIAaQBlAG4AZABzAA=="), form.MenuItem16.Text)
+            Assert.True(form.MenuItem16.Enabled)
+            form.MenuItem16.PerformClick()
+            Assert.Equal({pal.Nick}, File.ReadAllLines(Friends))
+            Assert.True(UI.WaitFor(Function() Shown().Contains(pal.Nick)))
+
             Assert.Equal(L("UgBlAG0AbwB2AGUAIAA=") & pal.Nick & L("IABmAHIAbwBtACAARgByAGkAZQBuAGQAcwA="), form.MenuItem16.Text)
             form.MenuItem16.PerformClick()
             Assert.Empty(File.ReadAllLines(Friends))
-            Assert.Equal(L("QQBkAGQAIAA=") & pal.Nick & L("IAB0AG8AIABGAHIAaQBlAG4AZABzAA=="), form.MenuItem16.Text)
-            ' The add branch compares the text's first three letters with a longer hidden literal: the remove branch runs again.
-            form.MenuItem16.PerformClick()
-            Assert.Empty(File.ReadAllLines(Friends))
+            Assert.DoesNotContain(pal.Nick, Shown())
             form.Disconnect()
         End Using
     End Sub

@@ -9,8 +9,9 @@ Public Class RoomTests
         Using other As New Peer(Chat.Unique("them"))
             other.Send(room)
             Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, room).Any(Function(t) t.Contains(other.Nick & L("IAA=") & room))))
+            form.TabC.SelectedIndex = 0
             form.TabC.SelectedTab = form.TabC.TabPages(room)
-            ' TabC_SelectedIndexChanged's room check compares one letter with a hidden literal and leaves MenuItem5 disabled here.
+            Assert.True(form.MenuItem5.Enabled)
             form.MenuItem5.PerformClick()
             Assert.True(UI.WaitFor(Function() Chat.TabTexts(form, room).Any(Function(t) t.Contains(L("IAA=") & nick & L("IAA=") & other.Nick))))
         End Using
