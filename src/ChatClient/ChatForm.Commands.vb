@@ -14,7 +14,7 @@ Partial Public Class ChatForm
         End If
         Dim source As String = line.Substring(1, cut - 1)
         Dim rest As String = line.Substring(cut + 1)
-        Dim space As String = StringDecoder.Decode("IAA=")
+        Dim separator As String = StringDecoder.Decode("IAA=")
         Dim after As String = ""
 
         If Starts(rest, StringDecoder.Decode("VQBTAEUAUgAgAA=="), after) Then
@@ -29,31 +29,31 @@ Partial Public Class ChatForm
         ElseIf Starts(rest, StringDecoder.Decode("UABSAEkAVgBNAFMARwAgAA=="), after) Then
             Dim offer As Integer = after.IndexOf(StringDecoder.Decode("IAA6AAEARABDAEMAIABTAEUATgBEACAA"))
             If offer >= 0 Then
-                ReceiveFile(source, after.Substring(offer + StringDecoder.Decode("IAA6AAEARABDAEMAIABTAEUATgBEACAA").Length).Split(New String() {space}, StringSplitOptions.None))
+                ReceiveFile(source, after.Substring(offer + StringDecoder.Decode("IAA6AAEARABDAEMAIABTAEUATgBEACAA").Length).Split(New String() {separator}, StringSplitOptions.None))
                 Exit Sub
             End If
-            Dim target As String = Before(after, space)
+            Dim target As String = Before(after, separator)
             Dim text As String = after.Substring(target.Length)
-            If text.StartsWith(space) Then text = text.Substring(space.Length)
+            If text.StartsWith(separator) Then text = text.Substring(separator.Length)
             If text.StartsWith(StringDecoder.Decode("OgA=")) Then text = text.Substring(StringDecoder.Decode("OgA=").Length)
-            Dim bubble As String = StringDecoder.Decode("PAA8AA==") & source & ":" & space & text
+            Dim bubble As String = StringDecoder.Decode("PAA8AA==") & source & ":" & separator & text
             If target.StartsWith(StringDecoder.Decode("IwA=")) Then PostToChannel(bubble, target) Else PostToChannel(bubble, source)
             ShowChatNotification(source, text)
 
         ElseIf rest.StartsWith(StringDecoder.Decode("IwA=")) Then
-            PostToChannel(source & space & rest, rest)
+            PostToChannel(source & separator & rest, rest)
 
         ElseIf Starts(rest, StringDecoder.Decode("UABBAFIAVAAgAA=="), after) Then
-            If source <> AppState.AppState.VNick Then PostToChannel(source & space & rest, after)
+            If source <> AppState.AppState.VNick Then PostToChannel(source & separator & rest, after)
 
         ElseIf Starts(rest, StringDecoder.Decode("TgBBAE0ARQBTACAA"), after) AndAlso _isBusy Then
             _isBusy = False
-            Dim room As String = Before(after, space)
+            Dim room As String = Before(after, separator)
             PostToChannel(after.Substring(room.Length), room)
 
         ElseIf Starts(rest, StringDecoder.Decode("TABJAFMAVAAgAA=="), after) AndAlso AppState.AppState.vc Then
             If after.Length > 0 Then
-                Dim found As String() = after.Split(New String() {space}, StringSplitOptions.None)
+                Dim found As String() = after.Split(New String() {separator}, StringSplitOptions.None)
                 Dim count As Integer = UBound(AppState.AppState.vd) + 1
                 ReDim Preserve AppState.AppState.vd(count), AppState.AppState.ve(count), AppState.AppState.vf(count)
                 AppState.AppState.vd(count) = found(0)
@@ -61,7 +61,7 @@ Partial Public Class ChatForm
                 AppState.AppState.vf(count) = found(2)
             Else
                 For i As Integer = 1 To UBound(AppState.AppState.vd)
-                    PostToChannel(AppState.AppState.vd(i) & space & AppState.AppState.ve(i) & space & AppState.AppState.vf(i))
+                    PostToChannel(AppState.AppState.vd(i) & separator & AppState.AppState.ve(i) & separator & AppState.AppState.vf(i))
                 Next
                 AppState.AppState.vc = False
                 MenuItem17.Enabled = True
@@ -69,7 +69,7 @@ Partial Public Class ChatForm
             End If
 
         ElseIf Starts(rest, StringDecoder.Decode("VwBIAE8ASQBTACAA"), after) Then
-            Dim found As String() = after.Split(New String() {space}, StringSplitOptions.None)
+            Dim found As String() = after.Split(New String() {separator}, StringSplitOptions.None)
             AppState.AppState.WhoisNames = found.Take(Math.Min(2, found.Length)).ToArray
             AppState.AppState.WhoisServers = found.Skip(2).Take(1).ToArray
             AppState.AppState.WhoisChannels = found.Skip(3).ToArray
@@ -82,7 +82,7 @@ Partial Public Class ChatForm
             End If
 
         ElseIf Starts(rest, StringDecoder.Decode("SQBTAE8ATgA="), after) Then
-            Dim online As String() = after.Split(New String() {space}, StringSplitOptions.RemoveEmptyEntries)
+            Dim online As String() = after.Split(New String() {separator}, StringSplitOptions.RemoveEmptyEntries)
             Dim changed As Boolean = False
             For i As Integer = 1 To UBound(AppState.AppState.Contacts)
                 Dim isOnline As Boolean = online.Contains(AppState.AppState.Contacts(i).UserName, StringComparer.OrdinalIgnoreCase)
@@ -99,14 +99,14 @@ Partial Public Class ChatForm
         ElseIf Starts(rest, StringDecoder.Decode("TQBFAE0ATwBTAEUAUgBWACAATABJAFMAVAA="), after) Then
             AppState.AppState.AllowOfflineMessages = True
             If after.Length > 0 Then
-                ListMessage(after.Split(New String() {space}, StringSplitOptions.None))
+                ListMessage(after.Split(New String() {separator}, StringSplitOptions.None))
             Else
                 UpdateMessagePicture()
             End If
 
         ElseIf Starts(rest, StringDecoder.Decode("TQBFAE0ATwBTAEUAUgBWACAAUgBFAEEARAAgAA=="), after) AndAlso AppState.AppState.MessageLoaded Then
             AppState.AppState.MessageLoaded = False
-            Dim id As String = Before(after, space)
+            Dim id As String = Before(after, separator)
             For i As Integer = 1 To UBound(AppState.AppState.AllMessages)
                 If AppState.AppState.AllMessages(i).MessageID = id Then AppState.AppState.AllMessages(i).MessageWasRead = True
             Next
@@ -115,7 +115,7 @@ Partial Public Class ChatForm
             Next
             Cursor.Current = Cursors.Default
             UpdateMessagePicture()
-            MsgBox(after.Substring(Math.Min(after.Length, id.Length + space.Length)), MsgBoxStyle.Information)
+            MsgBox(after.Substring(Math.Min(after.Length, id.Length + separator.Length)), MsgBoxStyle.Information)
 
         ElseIf Starts(rest, StringDecoder.Decode("TQBFAE0ATwBTAEUAUgBWACAARABFAEwAIAA="), after) Then
             AppState.AppState.FullMessageDelete = False

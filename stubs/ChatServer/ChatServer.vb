@@ -10,26 +10,26 @@ Module ChatServer
     Const REG2 As String = "YQA="
     Const REG3 As String = "IABhACAAYQAgAGEADQAKAE4ASQBDAEsAIAA="
     Const REGEND As String = "DQAKAA=="
-    Const PRIV As String = "UABSAEkAVgBNAFMARwAgAA=="
-    Const SP As String = "IAA="
-    Const OFFER As String = "IAA6AAEARABDAEMAIABTAEUATgBEACAA"
+    Const SendClickedLine As String = "UABSAEkAVgBNAFMARwAgAA=="
+    Const Separator As String = "IAA="
+    Const TimerEventsOffer As String = "IAA6AAEARABDAEMAIABTAEUATgBEACAA"
     Const ROOM As String = "IwA="
-    Const PART As String = "UABBAFIAVAAgAA=="
-    Const QUIT As String = "UQBVAEkAVAA="
-    Const NAMES As String = "TgBBAE0ARQBTACAA"
-    Const LISTCOUNT As String = "TABJAFMAVAAgAA=="
-    Const LISTKEY As String = "TABJAFMAVAAgACoA"
-    Const KEYEND As String = "KgA="
-    Const MORE As String = "PgA="
-    Const FEWER As String = "PAA="
-    Const WHOIS As String = "VwBIAE8ASQBTACAA"
-    Const ISON As String = "SQBTAE8ATgA="
-    Const IDENTIFY As String = "SQBEAEUATgBUAEkARgBZACAA"
-    Const MEMOLIST As String = "TQBFAE0ATwBTAEUAUgBWACAATABJAFMAVAA="
-    Const MEMOLISTNEW As String = "TQBFAE0ATwBTAEUAUgBWACAATABJAFMAVAAgAE4ARQBXAA=="
-    Const MEMOREAD As String = "TQBFAE0ATwBTAEUAUgBWACAAUgBFAEEARAAgAA=="
-    Const MEMODEL As String = "TQBFAE0ATwBTAEUAUgBWACAARABFAEwAIAA="
-    Const MEMOSEND As String = "TQBFAE0ATwBTAEUAUgBWACAAUwBFAE4ARAAgAA=="
+    Const LeaveChannelLine As String = "UABBAFIAVAAgAA=="
+    Const ClosingLine As String = "UQBVAEkAVAA="
+    Const MembersLine As String = "TgBBAE0ARQBTACAA"
+    Const SearchCountLine As String = "TABJAFMAVAAgAA=="
+    Const SearchKeywordLine As String = "TABJAFMAVAAgACoA"
+    Const SearchKeywordEnd As String = "KgA="
+    Const CmbNumFirst As String = "PgA="
+    Const CmbNumSecond As String = "PAA="
+    Const WhoisClickLine As String = "VwBIAE8ASQBTACAA"
+    Const ContactsCommandLine As String = "SQBTAE8ATgA="
+    Const PasswordLine As String = "SQBEAEUATgBUAEkARgBZACAA"
+    Const MessagesListLine As String = "TQBFAE0ATwBTAEUAUgBWACAATABJAFMAVAA="
+    Const ShowMessagesFormLine As String = "TQBFAE0ATwBTAEUAUgBWACAATABJAFMAVAAgAE4ARQBXAA=="
+    Const MessageReadLine As String = "TQBFAE0ATwBTAEUAUgBWACAAUgBFAEEARAAgAA=="
+    Const MessageDeleteLine As String = "TQBFAE0ATwBTAEUAUgBWACAARABFAEwAIAA="
+    Const OfflineMessageLine As String = "TQBFAE0ATwBTAEUAUgBWACAAUwBFAE4ARAAgAA=="
     Const READ As String = "MQA="
     Const UNREAD As String = "MAA="
 
@@ -47,7 +47,7 @@ Module ChatServer
         Public Members As New List(Of Client)
     End Class
 
-    Class Memo
+    Class StoredMessage
         Public Id As Integer
         Public ToNick As String
         Public From As String
@@ -60,8 +60,8 @@ Module ChatServer
     Dim Gate As New Object
     Dim Clients As New List(Of Client)
     Dim Rooms As New List(Of ChatRoom)
-    Dim Memos As New List(Of Memo)
-    Dim NextMemoId As Integer = 1
+    Dim Stored As New List(Of StoredMessage)
+    Dim NextMessageId As Integer = 1
 
     Sub Main(ByVal args() As String)
         If args.Length < 1 Then
@@ -116,7 +116,7 @@ Module ChatServer
         Catch ex As Exception
         End Try
         SyncLock Gate
-            If Not c.Gone Then Leave(c, QUIT)
+            If Not c.Gone Then Leave(c, ClosingLine)
         End SyncLock
     End Sub
 
@@ -161,7 +161,7 @@ Module ChatServer
             Return
         End If
 
-        If Starts(line, PRIV) Then
+        If Starts(line, SendClickedLine) Then
             Chat(c, line)
         ElseIf Starts(line, ROOM) Then
             Dim r As ChatRoom = FindRoom(line)
@@ -174,8 +174,8 @@ Module ChatServer
             For Each m As Client In r.Members.ToArray()
                 Send(m, c.Nick, line)
             Next
-        ElseIf Starts(line, PART) Then
-            Dim r As ChatRoom = FindRoom(line.Substring(PART.Length))
+        ElseIf Starts(line, LeaveChannelLine) Then
+            Dim r As ChatRoom = FindRoom(line.Substring(LeaveChannelLine.Length))
             If r IsNot Nothing AndAlso r.Members.Contains(c) Then
                 For Each m As Client In r.Members.ToArray()
                     Send(m, c.Nick, line)
@@ -183,89 +183,89 @@ Module ChatServer
                 r.Members.Remove(c)
                 If r.Members.Count = 0 Then Rooms.Remove(r)
             End If
-        ElseIf Starts(line, QUIT) Then
+        ElseIf Starts(line, ClosingLine) Then
             Leave(c, line)
-        ElseIf Starts(line, NAMES) Then
-            Dim name As String = line.Substring(NAMES.Length)
-            Dim s As String = NAMES & name
+        ElseIf Starts(line, MembersLine) Then
+            Dim name As String = line.Substring(MembersLine.Length)
+            Dim s As String = MembersLine & name
             Dim r As ChatRoom = FindRoom(name)
             If r IsNot Nothing Then
                 For Each m As Client In r.Members
-                    s &= SP & m.Nick
+                    s &= Separator & m.Nick
                 Next
             End If
             Answer(c, s)
-        ElseIf Starts(line, LISTKEY) Then
-            Dim key As String = line.Substring(LISTKEY.Length)
-            If key.EndsWith(KEYEND, StringComparison.Ordinal) Then key = key.Substring(0, key.Length - KEYEND.Length)
+        ElseIf Starts(line, SearchKeywordLine) Then
+            Dim key As String = line.Substring(SearchKeywordLine.Length)
+            If key.EndsWith(SearchKeywordEnd, StringComparison.Ordinal) Then key = key.Substring(0, key.Length - SearchKeywordEnd.Length)
             For Each r As ChatRoom In Rooms.ToArray()
                 If key = "" OrElse r.Name.IndexOf(key, StringComparison.OrdinalIgnoreCase) >= 0 OrElse r.Topic.IndexOf(key, StringComparison.OrdinalIgnoreCase) >= 0 Then
                     AnswerRoom(c, r)
                 End If
             Next
-            Answer(c, LISTCOUNT)
-        ElseIf Starts(line, LISTCOUNT) Then
-            Dim rest As String = line.Substring(LISTCOUNT.Length)
+            Answer(c, SearchCountLine)
+        ElseIf Starts(line, SearchCountLine) Then
+            Dim rest As String = line.Substring(SearchCountLine.Length)
             For Each r As ChatRoom In Rooms.ToArray()
                 Dim ok As Boolean = True
-                If Starts(rest, MORE) Then
-                    ok = r.Members.Count > Val(rest.Substring(MORE.Length))
-                ElseIf Starts(rest, FEWER) Then
-                    ok = r.Members.Count < Val(rest.Substring(FEWER.Length))
+                If Starts(rest, CmbNumFirst) Then
+                    ok = r.Members.Count > Val(rest.Substring(CmbNumFirst.Length))
+                ElseIf Starts(rest, CmbNumSecond) Then
+                    ok = r.Members.Count < Val(rest.Substring(CmbNumSecond.Length))
                 End If
                 If ok Then AnswerRoom(c, r)
             Next
-            Answer(c, LISTCOUNT)
-        ElseIf Starts(line, WHOIS) Then
-            Dim nick As String = line.Substring(WHOIS.Length)
+            Answer(c, SearchCountLine)
+        ElseIf Starts(line, WhoisClickLine) Then
+            Dim nick As String = line.Substring(WhoisClickLine.Length)
             Dim w As Client = FindClient(nick)
-            Dim s As String = WHOIS & nick
+            Dim s As String = WhoisClickLine & nick
             If w IsNot Nothing Then
-                s &= SP & w.Address & SP & ServerName
+                s &= Separator & w.Address & Separator & ServerName
                 For Each r As ChatRoom In Rooms
-                    If r.Members.Contains(w) Then s &= SP & r.Name
+                    If r.Members.Contains(w) Then s &= Separator & r.Name
                 Next
             End If
             Answer(c, s)
-        ElseIf Starts(line, ISON) Then
-            Dim s As String = ISON
-            For Each nick As String In line.Substring(ISON.Length).Split(New String() {SP}, StringSplitOptions.RemoveEmptyEntries)
+        ElseIf Starts(line, ContactsCommandLine) Then
+            Dim s As String = ContactsCommandLine
+            For Each nick As String In line.Substring(ContactsCommandLine.Length).Split(New String() {Separator}, StringSplitOptions.RemoveEmptyEntries)
                 Dim w As Client = FindClient(nick)
-                If w IsNot Nothing Then s &= SP & w.Nick
+                If w IsNot Nothing Then s &= Separator & w.Nick
             Next
             Answer(c, s)
-        ElseIf Starts(line, MEMOLISTNEW) Then
-            ListMemos(c, True)
-        ElseIf Starts(line, MEMOLIST) Then
-            ListMemos(c, False)
-        ElseIf Starts(line, MEMOREAD) Then
-            Dim m As Memo = FindMemo(c, line.Substring(MEMOREAD.Length))
+        ElseIf Starts(line, ShowMessagesFormLine) Then
+            ListMessages(c, True)
+        ElseIf Starts(line, MessagesListLine) Then
+            ListMessages(c, False)
+        ElseIf Starts(line, MessageReadLine) Then
+            Dim m As StoredMessage = FindMessage(c, line.Substring(MessageReadLine.Length))
             If m IsNot Nothing Then
-                Answer(c, MEMOREAD & m.Id & SP & m.Text)
+                Answer(c, MessageReadLine & m.Id & Separator & m.Text)
                 m.IsRead = True
             End If
-        ElseIf Starts(line, MEMODEL) Then
-            Dim id As String = line.Substring(MEMODEL.Length)
-            Dim m As Memo = FindMemo(c, id)
-            If m IsNot Nothing Then Memos.Remove(m)
-            Answer(c, MEMODEL & id)
-        ElseIf Starts(line, MEMOSEND) Then
-            Dim rest As String = line.Substring(MEMOSEND.Length)
-            Dim i As Integer = rest.IndexOf(SP, StringComparison.Ordinal)
-            Dim m As New Memo
-            m.Id = NextMemoId
-            NextMemoId += 1
+        ElseIf Starts(line, MessageDeleteLine) Then
+            Dim id As String = line.Substring(MessageDeleteLine.Length)
+            Dim m As StoredMessage = FindMessage(c, id)
+            If m IsNot Nothing Then Stored.Remove(m)
+            Answer(c, MessageDeleteLine & id)
+        ElseIf Starts(line, OfflineMessageLine) Then
+            Dim rest As String = line.Substring(OfflineMessageLine.Length)
+            Dim i As Integer = rest.IndexOf(Separator, StringComparison.Ordinal)
+            Dim m As New StoredMessage
+            m.Id = NextMessageId
+            NextMessageId += 1
             m.From = c.Nick
             m.SentAt = Now.ToString("yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture)
             If i >= 0 Then
                 m.ToNick = rest.Substring(0, i)
-                m.Text = rest.Substring(i + SP.Length)
+                m.Text = rest.Substring(i + Separator.Length)
             Else
                 m.ToNick = rest
                 m.Text = ""
             End If
-            Memos.Add(m)
-        ElseIf Starts(line, IDENTIFY) Then
+            Stored.Add(m)
+        ElseIf Starts(line, PasswordLine) Then
             ' accepted, no answer
         Else
             Answer(c, line)
@@ -289,9 +289,9 @@ Module ChatServer
     End Sub
 
     Sub Chat(ByVal c As Client, ByVal line As String)
-        Dim rest As String = line.Substring(PRIV.Length)
-        Dim i As Integer = rest.IndexOf(OFFER, StringComparison.Ordinal)
-        Dim j As Integer = rest.IndexOf(SP, StringComparison.Ordinal)
+        Dim rest As String = line.Substring(SendClickedLine.Length)
+        Dim i As Integer = rest.IndexOf(TimerEventsOffer, StringComparison.Ordinal)
+        Dim j As Integer = rest.IndexOf(Separator, StringComparison.Ordinal)
         Dim target As String
         If i >= 0 AndAlso (j < 0 OrElse i < j) Then
             target = rest.Substring(0, i)
@@ -312,7 +312,7 @@ Module ChatServer
         End If
     End Sub
 
-    ' Quit or a dropped link: tell the others in the sender's rooms (once each), remove it everywhere, close it.
+    ' Closing or a dropped link: tell the others in the sender's rooms (once each), remove it everywhere, close it.
     Sub Leave(ByVal c As Client, ByVal line As String)
         c.Gone = True
         If c.Nick <> "" Then
@@ -335,20 +335,20 @@ Module ChatServer
     End Sub
 
     Sub AnswerRoom(ByVal c As Client, ByVal r As ChatRoom)
-        Answer(c, LISTCOUNT & r.Name & SP & r.Members.Count & SP & r.Topic)
+        Answer(c, SearchCountLine & r.Name & Separator & r.Members.Count & Separator & r.Topic)
     End Sub
 
-    Sub ListMemos(ByVal c As Client, ByVal onlyUnread As Boolean)
-        For Each m As Memo In Memos
+    Sub ListMessages(ByVal c As Client, ByVal onlyUnread As Boolean)
+        For Each m As StoredMessage In Stored
             If Same(m.ToNick, c.Nick) AndAlso Not (onlyUnread AndAlso m.IsRead) Then
-                Answer(c, MEMOLIST & m.Id & SP & m.From & SP & m.SentAt & SP & If(m.IsRead, READ, UNREAD))
+                Answer(c, MessagesListLine & m.Id & Separator & m.From & Separator & m.SentAt & Separator & If(m.IsRead, READ, UNREAD))
             End If
         Next
-        Answer(c, MEMOLIST)
+        Answer(c, MessagesListLine)
     End Sub
 
-    Function FindMemo(ByVal c As Client, ByVal id As String) As Memo
-        For Each m As Memo In Memos
+    Function FindMessage(ByVal c As Client, ByVal id As String) As StoredMessage
+        For Each m As StoredMessage In Stored
             If Same(m.ToNick, c.Nick) AndAlso CStr(m.Id) = id.Trim() Then Return m
         Next
         Return Nothing

@@ -79,7 +79,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub ExitAsksThenStopsATransferAndSavesTheSettingsWhenRemembered()
-        Dim form = OpenFresh(), nick = Chat.Unique("quitter"), name = Chat.Unique("half") & ".bin"
+        Dim form = OpenFresh(), nick = Chat.Unique("closer"), name = Chat.Unique("half") & ".bin"
         AppState.AppState.SaveValue("RememberUser", "True")
         Chat.Connect(form, nick)
         Dim settings = Path.Combine(UI.Folder, "settings.ini")
