@@ -45,11 +45,6 @@ Public Class OptionsTests
         Directory.CreateDirectory(root & "a")
         File.WriteAllText(root & "a" & Path.DirectorySeparatorChar & "f.txt", "")
         File.WriteAllText(root & "a" & Path.DirectorySeparatorChar & "g.log", "")
-        ' The tree borrows the main window's folder and file images, read under empty keys that find nothing here.
-        Dim form = UI.OpenMainWindow()
-        form.FolderClose.Image = New Drawing.Bitmap(16, 16)
-        form.FolderOpen.Image = form.FolderClose.Image
-        form.File.Image = form.FolderClose.Image
         Dim tree As New FileBrowser.FolderTree With {.RootPath = root, .FileFilter = "*.txt"}
         Using host As New Form
             host.Controls.Add(tree)
