@@ -39,6 +39,7 @@ Partial Public Class FolderTree
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.treeDirectories.CheckBoxes = False
+        Me.treeDirectories.ContextMenu = Me.ctxDirList
         Me.treeDirectories.ImageIndex = 0
         Me.treeDirectories.ImageList = Me.lstImages
         Me.treeDirectories.Indent = 16
@@ -52,9 +53,22 @@ Partial Public Class FolderTree
         AddHandler Me.treeDirectories.BeforeExpand, AddressOf Me.treeDirectories_BeforeExpand
         AddHandler Me.treeDirectories.AfterSelect, AddressOf Me.treeDirectories_AfterSelect
         '
+        'ctxDirList
+        '
+        Me.ctxDirList.MenuItems.Add(Me.mnuFileCut)
+        Me.ctxDirList.MenuItems.Add(Me.mnuFileCopy)
+        Me.ctxDirList.MenuItems.Add(Me.mnuFilePaste)
+        Me.ctxDirList.MenuItems.Add(Me.mnuFileDelete)
+        Me.ctxDirList.MenuItems.Add(Me.mnuFileNew)
+        Me.ctxDirList.MenuItems.Add(Me.MenuItem1)
+        Me.ctxDirList.MenuItems.Add(Me.mnuFileRename)
+        Me.ctxDirList.MenuItems.Add(Me.MenuItem3)
+        Me.ctxDirList.MenuItems.Add(Me.mnuFileProperties)
+        '
         'mnuFileCut
         '
         Me.mnuFileCut.Text = TextDecoder.StringDecoder.da("QwB1AHQA")
+        AddHandler Me.mnuFileCut.Click, AddressOf Me.OnCut
         '
         'mnuFileCopy
         '
@@ -64,6 +78,15 @@ Partial Public Class FolderTree
         '
         Me.mnuFilePaste.Enabled = False
         Me.mnuFilePaste.Text = ""
+        AddHandler Me.mnuFilePaste.Click, AddressOf Me.OnPaste
+        '
+        'mnuFileDelete
+        '
+        AddHandler Me.mnuFileDelete.Click, AddressOf Me.OnDelete
+        '
+        'mnuFileNew
+        '
+        AddHandler Me.mnuFileNew.Click, AddressOf Me.OnNewFile
         '
         'MenuItem3
         '

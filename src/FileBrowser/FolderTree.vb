@@ -419,7 +419,7 @@ Public Class FolderTree
             End If
 
         End If
-        If mbCutted = False Then
+        If mbCutted Then
             If _bFile Then
                 File.Delete(mCuttedString)
             Else

@@ -65,6 +65,58 @@ Public Class OptionsTests
         Directory.Delete(root, True)
     End Sub
 
+    ''' <summary>Shows a FolderTree on folders a and b of a new root, as a host form does, and runs test on its tree.</summary>
+    Private Sub OnTree(ByVal test As Action(Of String, TreeView))
+        Dim root As String = Path.Combine(UI.Folder, Chat.Unique("tree")) & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(root & "a")
+        Directory.CreateDirectory(root & "b")
+        Using host As New Form, tree As New FileBrowser.FolderTree With {.RootPath = root}
+            host.Controls.Add(tree)
+            host.Show()
+            tree.LoadTree()
+            test(root, Replies.Find(Of TreeView)(tree).Single)
+        End Using
+        Directory.Delete(root, True)
+    End Sub
+
+    ''' <summary>Selects a node and clicks the context menu's item at index, as a user does.</summary>
+    Private Sub Pick(ByVal view As TreeView, ByVal node As TreeNode, ByVal index As Integer)
+        view.SelectedNode = node
+        Assert.True(view.ContextMenu.MenuItems(index).Enabled)
+        view.ContextMenu.MenuItems(index).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub FolderTreeMenuMakesTypedFolder()
+        OnTree(Sub(root, view)
+                   Replies.Answer(Sub(window)
+                                      Replies.Find(Of TextBox)(window)(0).Text = "new"
+                                      Replies.Find(Of Button)(window)(0).PerformClick()
+                                  End Sub)
+                   Pick(view, view.Nodes(0), 4)
+                   Assert.True(Directory.Exists(root & "a" & Path.DirectorySeparatorChar & "new"))
+                   Assert.Equal({"new"}, view.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FolderTreeMenuCutAndPasteMovesFolder()
+        OnTree(Sub(root, view)
+                   Pick(view, view.Nodes(0), 0)
+                   Pick(view, view.Nodes(1), 2)
+                   Assert.True(Directory.Exists(root & "b" & Path.DirectorySeparatorChar & "a"))
+                   Assert.False(Directory.Exists(root & "a"))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FolderTreeMenuDeleteTakesNodeOut()
+        OnTree(Sub(root, view)
+                   Pick(view, view.Nodes(0), 3)
+                   Assert.Equal({"b"}, view.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+               End Sub)
+    End Sub
+
     <Fact>
     Public Sub InputDialogReturnsTypedTextOnOkAndNothingOnCancel()
         For Each button As Integer In {0, 1}
