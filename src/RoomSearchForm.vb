@@ -58,7 +58,7 @@ Public Class RoomSearchForm
             PaneListOptions.Width = ClientRectangle.Width - 2
 
 
-            PaneListOptions.Height = ClientRectangle.Height - 2
+            PaneListOptions.Height = ClientRectangle.Height - 2 - kbHeight
         Catch ex As Exception
         End Try
     End Sub

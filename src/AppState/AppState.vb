@@ -151,7 +151,7 @@ Namespace AppState
                 Dim first As Boolean = True
                 For i As Integer = 1 To UBound(Contacts)
                     If Not Contacts(i).IsDeleted AndAlso Contacts(i).IsOnline = online Then
-                        form.AddFriendEntry(Contacts(i).UserName, online, first, If(first, 5, 0), online)
+                        form.AddFriendEntry(Contacts(i).UserName, Not online, first, If(first, 5, 0), online)
                         first = False
                     End If
                 Next

@@ -63,10 +63,11 @@ Partial Public Class ChatForm
 
         Try
 
-            Dim writer As New System.IO.StreamWriter(_connection.GetStream, System.Text.Encoding.Default, ycmd.Length)
+            Dim writer As New System.IO.StreamWriter(_connection.GetStream, System.Text.Encoding.Default, ycmd.Length + 1)
             writer.Write(ycmd + TextDecoder.StringDecoder.passWord_64("DQA="))
             writer.Flush()
-        Catch
+        Catch ex As Exception
+            PostToChannel(ex.Message, "")
         End Try
     End Sub
 
@@ -76,7 +77,7 @@ Partial Public Class ChatForm
             Dim num As Integer = _connection.GetStream().EndRead(ar)
 
             If num < 1 Then
-                Disconnect()
+                AppState.AppState.PendingEvent = 1 ' TimerEvents disconnects on the form's thread
                 Exit Sub
             End If
 
@@ -84,7 +85,7 @@ Partial Public Class ChatForm
             _connection.GetStream.BeginRead(_receiveBuffer, 0, _connection.ReceiveBufferSize, AddressOf OnDataReceived, Nothing)
 
         Catch ex As Exception
-
+            If _connection IsNot Nothing Then AppState.AppState.PendingEvent = 1
         End Try
     End Sub
 
@@ -149,7 +150,7 @@ Partial Public Class ChatForm
         Dim zN As Integer
 
 
-        Dim sb As New System.Text.StringBuilder()
+        Dim sb As New System.Text.StringBuilder(_partialLine)
 
         For zN = start To (start + count - 1)
             If buf(zN) = 10 Then
@@ -166,6 +167,7 @@ Partial Public Class ChatForm
             End If
         Next
 
+        _partialLine = sb.ToString
         sb = Nothing
 
     End Sub

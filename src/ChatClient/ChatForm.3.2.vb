@@ -125,6 +125,7 @@ Partial Public Class ChatForm
                 End If
 
             Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation)
 
             End Try
 
@@ -235,6 +236,7 @@ Partial Public Class ChatForm
 
             End If
 
+        Else : Return
         End If  ' enabled 
 
         ReDim AppState.AppState.WhoisNames(0)
@@ -498,6 +500,7 @@ Partial Public Class ChatForm
 
             Case 4
                 If Me.TimerWatchUsers.Enabled = False Then Me.TimerWatchUsers.Enabled = True
+                AppState.AppState.PendingEvent = 0
 
         End Select
 
@@ -514,7 +517,7 @@ Partial Public Class ChatForm
                     Dim ValueProg As Long = 0
                     SentBytes = AppState.AppState.FilesReceived(d4).TransferredBytes
                     FileSisz = CType(AppState.AppState.FilesReceived(d4).FileSize, Long)
-                    ValueProg = (SentBytes / FileSisz) * 100
+                    If FileSisz > 0 Then ValueProg = (SentBytes / FileSisz) * 100 Else ValueProg = 100
 
                     If ValueProg >= 100 Then
                         _completedLinks(d4).Tag = AppState.AppState.FilesReceived(d4).SavedPath
@@ -566,7 +569,7 @@ Partial Public Class ChatForm
 
                     rculd = AppState.AppState.FilesToSend(d4).SentBytes
                     scxv = CType(AppState.AppState.FilesToSend(d4).FileSize, Long)
-                    vlnotr = (rculd / scxv) * 100
+                    If scxv > 0 Then vlnotr = (rculd / scxv) * 100 Else vlnotr = 100
                     _entryTitleLabels(d4).Text = vlnotr.ToString & StringDecoder.Decode("JQA=")
                     _entryProgressBars(d4).Value = vlnotr
 

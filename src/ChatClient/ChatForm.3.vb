@@ -142,6 +142,7 @@ Partial Public Class ChatForm
         Try
 
             If target.Controls.Count > 20 Then
+                For Each oldLabel As Label In target.Controls.OfType(Of Label).ToArray : oldLabel.Dispose() : Next
                 target.Controls.Clear()
                 GC.Collect()
             Else
@@ -172,6 +173,7 @@ Partial Public Class ChatForm
             Dim sfRetio As String = v.StringDecoder.da("MAA=")
             intNPntSize = lblR.Font.Size
             pxWidth = Convert.ToInt32(PointsToPixels(intNPntSize, graph.DpiX)) * (lblR.Text.Length)
+            graph.Dispose()
             sfRetio = Convert.ToInt32(pxWidth / (target.ClientRectangle.Width - 20)).ToString & v.StringDecoder.da("MAA=")
             lblR.Height = Val(sfRetio)
             If pxWidth / 4 < target.ClientRectangle.Width Then
@@ -326,7 +328,7 @@ Partial Public Class ChatForm
             End If
 
 
-            Dim menuPoint As New System.Drawing.Point(clicked.Top + (clicked.Height - 1), clicked.Left)
+            Dim menuPoint As New System.Drawing.Point(0, clicked.Height - 1)
             clicked.ContextMenu = ContextMenuUsers
 
             ContextMenuUsers.Show(clicked, menuPoint)

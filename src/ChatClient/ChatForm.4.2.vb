@@ -28,8 +28,8 @@ Partial Public Class ChatForm
             AppState.FilesToSend(AppState.FilesToSendCount).fileSize = fSize
             AppState.FilesToSend(AppState.FilesToSendCount).RecipientName = tStr
             AppState.FilesToSend(AppState.FilesToSendCount).SendRequest = True
-            ofd.Dispose()
         End If
+        ofd.Dispose()
     End Sub
     Private Sub HandleFriendMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         Dim tFName As String

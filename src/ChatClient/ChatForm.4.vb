@@ -232,7 +232,7 @@ Partial Public Class ChatForm
         AppState.FriendAvatars(AppState.FriendCount).Left = 8 : AppState.FriendAvatars(AppState.FriendCount).Top = 0
 
         AppState.FriendAvatars(AppState.FriendCount).Name = v.StringDecoder.da("RgByAGkAZQBuAGQAcwBQAHIAbwBnAHIAZQBzAHMAQgBhAHIA") & AppState.FriendCount.ToString
-        If as_Isoffline = True Then : picdf1 = PicOnline : Else : picdf1 = PicOffline : End If
+        If as_Isoffline = True Then : picdf1 = PicOffline : Else : picdf1 = PicOnline : End If
         AppState.FriendAvatars(AppState.FriendCount).Image = picdf1.Image
         AppState.FriendAvatars(AppState.FriendCount).Visible = True : AppState.FriendAvatars(AppState.FriendCount).BringToFront()
 

@@ -102,6 +102,7 @@ Partial Public Class ChatForm
 
     Public _client As System.Net.Sockets.TcpClient
     Public _receiveBuffer As Byte()
+    Private _partialLine As String = "" ' a server line's start that came without its end, kept for the next read
     Public _serverHost As String
     Public _userName As String
     Public _sessionKey As String = v.StringDecoder.da("LAA=")

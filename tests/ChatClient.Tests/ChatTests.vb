@@ -16,15 +16,22 @@ Public Class ChatTests
         Assert.Equal("newbie", AppState.AppState.VNick)
 
         Assert.True(UI.WaitFor(Function() listener.Pending))
-        Using server As New Peer(listener.AcceptTcpClient(), L("DQA="))
+        Dim link = listener.AcceptTcpClient()
+        Using server As New Peer(link, L("DQA="))
             server.WaitLine(Function(line) line.Contains(L("IABhACAAYQAgAGEADQAKAE4ASQBDAEsAIAA=") & "newbie" & L("DQAKAA==")))
             Assert.False(form.MenuItem4.Enabled)
             server.Send(":srv " & L("VQBTAEUAUgAgAA==") & "newbie")
             server.WaitLine(Function(line) line = L("SQBEAEUATgBUAEkARgBZACAA") & "secret")
             Assert.True(form.IsReady)
             Assert.True(form.MenuItem4.Enabled And form.MenuItem17.Enabled And form.MenuItem20.Enabled)
-            form.Disconnect()
+            ' A line that comes in two reads is shown whole, and a reset of the link disconnects.
+            link.GetStream.Write(Text.Encoding.UTF8.GetBytes("hello "), 0, 6)
+            UI.WaitFor(Function() False, 1)
+            server.Send("world")
+            Assert.True(UI.WaitFor(Function() UI.Texts(form.TabC.TabPages(0)).Any(Function(t) t.StartsWith("hello world"))))
+            link.LingerState = New Net.Sockets.LingerOption(True, 0)
         End Using
+        Assert.True(UI.WaitFor(Function() form.MenuItem2.Text = L("") And Not form.MenuItem4.Enabled))
         listener.Stop()
     End Sub
 

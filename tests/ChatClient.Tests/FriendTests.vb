@@ -19,6 +19,7 @@ Public Class FriendTests
         Chat.Connect(form, Chat.Unique("me"))
         Assert.True(UI.WaitFor(Function() Shown()(0) = pal.Nick))
         Assert.Contains(form.LabelTitleMainOn, form.FriendsPanelMain.Controls.Cast(Of Control))
+        Assert.Same(form.PicOnline.Image, AppState.AppState.FriendAvatars(1).Image)
         pal.Dispose()
         ' TimerWatchUsers asks again every 15 seconds: its ticks are raised here at once.
         Dim poll = GetType(Windows.Forms.Timer).GetMethod("OnTick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)

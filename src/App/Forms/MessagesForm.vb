@@ -62,6 +62,7 @@ Namespace App.Forms
                 Me.MenuItem3.Enabled = True
                 AppState.AppState.SelectedMessageID = CInt(Messages.FocusedItem.Tag)
             Catch ex As Exception
+                Me.MenuItem2.Enabled = False : Me.MenuItem3.Enabled = False : AppState.AppState.SelectedMessageID = 0
 
             End Try
         End Sub

@@ -34,14 +34,16 @@ Public Class SocketConnection
     Protected _disposed As Boolean = False
 
     '  Создаем конструкторы класса
-    Public Sub New(ByVal S As Socket)
+    Public Sub New(ByVal S As Socket, Optional ByVal OnConnect As OnClientConnectEventHandler = Nothing)
         _socket = S
+        If OnConnect IsNot Nothing Then AddHandler Connected, OnConnect
         RaiseEvent Connected(Me)
         _socket.BeginReceive(_tempBuffer, 0, 1024, SocketFlags.None, AddressOf ReceivedCallback, Nothing)
     End Sub
 
-    Public Sub New(ByVal C As TcpClient)
+    Public Sub New(ByVal C As TcpClient, Optional ByVal OnConnect As OnClientConnectEventHandler = Nothing)
         _client = C
+        If OnConnect IsNot Nothing Then AddHandler Connected, OnConnect
 
         RaiseEvent Connected(Me)
         _client.GetStream.BeginRead(_tempBuffer, 0, 1024, AddressOf ReceivedCallback2, Nothing)
@@ -147,6 +149,7 @@ Public Class SocketConnection
             End If
         Catch ex As Exception
             RaiseEvent Disconnected(Me)
+            _client.Close()
         End Try
     End Sub
 
@@ -172,6 +175,7 @@ Public Class SocketConnection
             End If
         Catch ex As Exception
             RaiseEvent Disconnected(Me)
+            _socket.Close()
         End Try
     End Sub
 
