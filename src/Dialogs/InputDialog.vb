@@ -11,7 +11,7 @@ Friend Class InputDialog
     Private IsMouseDown As Boolean '' For Drag and Drop
 
     Private Sub btOK_Click(ByVal sender As Object, ByVal e As EventArgs)
-        If btOK.Text.Length > 0 Then
+        If txUserName.Text.Length > 0 Then
             pUser = txUserName.Text
             Me.DialogResult = DialogResult.OK
         End If

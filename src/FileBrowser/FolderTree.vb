@@ -69,6 +69,7 @@ Public Class FolderTree
             treeDirectories.EndUpdate()
 
         Catch _ex As Exception
+            treeDirectories.EndUpdate()
             MessageBox.Show(_ex.Message)
         End Try
 
@@ -182,7 +183,7 @@ Public Class FolderTree
 
             Dim _dirLoop As IO.DirectoryInfo
             For Each _dirLoop In _di.GetDirectories
-                RemoveFilesInDir(GetFullPath(_dirLoop.FullName), bCheck)
+                If Not RemoveFilesInDir(GetFullPath(_dirLoop.FullName), bCheck) Then Return (False)
             Next
 
         Catch
@@ -340,7 +341,7 @@ Public Class FolderTree
                         Directory.CreateDirectory(GetFullPath(treeDirectories.SelectedNode.Parent.FullPath & _
                          mSeparartor & _Dlg.InputText))
                         treeDirectories.SelectedNode.Parent.Nodes.Add(_Dlg.InputText)
-                        treeDirectories.SelectedNode = New TreeNode(_Dlg.InputText)
+                        treeDirectories.SelectedNode = treeDirectories.SelectedNode.Parent.LastNode
                     Else
                         If Not (treeDirectories.SelectedNode Is Nothing) Then
                             Directory.CreateDirectory(GetFullPath(treeDirectories.SelectedNode.FullPath) & _
@@ -350,7 +351,7 @@ Public Class FolderTree
                         End If
 
                         treeDirectories.SelectedNode.Nodes.Add(_Dlg.InputText)
-                        treeDirectories.SelectedNode = New TreeNode(_Dlg.InputText)
+                        treeDirectories.SelectedNode = treeDirectories.SelectedNode.LastNode
                     End If
                 End If
             End If
@@ -361,6 +362,7 @@ Public Class FolderTree
     End Sub
     Private Sub OnDelete(ByVal sender As Object, ByVal e As EventArgs)
         mCuttedString = GetFullPath(treeDirectories.SelectedNode.FullPath)
+        mbCutted = False
         mnuFilePaste.Enabled = True
 
         treeDirectories.SelectedNode.Remove()
@@ -411,10 +413,10 @@ Public Class FolderTree
 
             If File.Exists(mCuttedString) Then
 
-                InitializeNodes(New DirectoryInfo(_newNode.Parent.FullPath), _newNode.Parent)
+                InitializeNodes(New DirectoryInfo(GetFullPath(_newNode.Parent.FullPath)), _newNode.Parent)
             Else
-                ExpandDirectories(New DirectoryInfo(_newNode.Parent.FullPath), _newNode.Parent)
-                InitializeNodes(New DirectoryInfo(_newNode.FullPath), _newNode)
+                ExpandDirectories(New DirectoryInfo(GetFullPath(_newNode.Parent.FullPath)), _newNode.Parent)
+                InitializeNodes(New DirectoryInfo(GetFullPath(_newNode.FullPath)), _newNode)
 
             End If
 
@@ -488,7 +490,7 @@ Public Class FolderTree
                      _defaultIconStr.Length - _defaultIconStr.IndexOf(","c) - 1))
                     Dim _responseHandle As New IntPtr
                     _responseHandle = IntPtr.Zero
-                    _responseHandle = ExtractIconEx(sFileName, _iSysIcon, 0, _responseHandle, 1)
+                    ExtractIconEx(sFileName, _iSysIcon, 0, _responseHandle, 1)
 
                     lstImages.Images.Add(System.Drawing.Icon.FromHandle(_responseHandle))
                     Return (System.Drawing.Icon.FromHandle(_responseHandle))

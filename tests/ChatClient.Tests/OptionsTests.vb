@@ -49,10 +49,15 @@ Public Class OptionsTests
         Using host As New Form
             host.Controls.Add(tree)
             host.Show()
+            tree.RootPath = root & "none"
+            Replies.AnswerBox("OK")
+            tree.LoadTree()
+            tree.RootPath = root
             tree.ShowFiles = True
             tree.CheckBoxes = True
             Dim view = Replies.Find(Of TreeView)(tree).Single
             Assert.Equal({"a", "b"}, view.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            Assert.True(view.Nodes(1).IsVisible)
 
             view.Nodes(0).Checked = True
             Assert.Equal({"f.txt"}, view.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
@@ -112,8 +117,11 @@ Public Class OptionsTests
     <Fact>
     Public Sub FolderTreeMenuDeleteTakesNodeOut()
         OnTree(Sub(root, view)
+                   Pick(view, view.Nodes(0), 0)
                    Pick(view, view.Nodes(0), 3)
                    Assert.Equal({"b"}, view.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                   Pick(view, view.Nodes(0), 2)
+                   Assert.True(Directory.Exists(root & "a") AndAlso Directory.Exists(root & "b" & Path.DirectorySeparatorChar & "a"))
                End Sub)
     End Sub
 
@@ -121,12 +129,16 @@ Public Class OptionsTests
     Public Sub InputDialogReturnsTypedTextOnOkAndNothingOnCancel()
         For Each button As Integer In {0, 1}
             Dim dialog As New Dialogs.InputDialog
+            Dim onEmpty As DialogResult
             Replies.Answer(Sub(window)
+                               Replies.Find(Of Button)(window)(0).PerformClick()
+                               onEmpty = window.DialogResult
                                Replies.Find(Of TextBox)(window)(0).Text = "typed"
                                Replies.Find(Of Button)(window)(button).PerformClick()
                            End Sub)
             Assert.Equal(If(button = 0, DialogResult.OK, DialogResult.Cancel), dialog.ShowDialog())
             Assert.Equal(If(button = 0, "typed", ""), dialog.InputText)
+            Assert.Equal(DialogResult.None, onEmpty)
         Next
     End Sub
 End Class
