@@ -8,7 +8,7 @@ Public Class FolderTree
     Private mbEnhancedExplorer As Boolean
     Private mSelectedFileArray As ArrayList
     Private mCuttedString As String
-    Private mSeparartor As String
+    Private mSeparator As String
 
     Private mFilterPattern As String
     Public ExpandOnLoad As Boolean
@@ -26,14 +26,14 @@ Public Class FolderTree
     Public Sub New()
         mbMultiSelectEnabled = False
         mbEnhancedExplorer = False
-        mSeparartor = Path.DirectorySeparatorChar.ToString()
+        mSeparator = Path.DirectorySeparatorChar.ToString()
         mFilterPattern = TextDecoder.StringDecoder.da("KgAuACoA")
 
         ' This call is required by the Windows Form Designer.
         Me.InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        Me.treeDirectories.PathSeparator = mSeparartor
+        Me.treeDirectories.PathSeparator = mSeparator
         mSelectedFileArray = New ArrayList()
 
     End Sub
@@ -237,8 +237,8 @@ Public Class FolderTree
     Private Sub CopyDirectory(ByVal SourceDir As String, ByVal DestinationDirectory As String, ByVal bCheck As Boolean)
         Dim _sItem As String
         Dim _sDirSeparator As Char = CChar(DestinationDirectory.Chars(DestinationDirectory.Length - 1))
-        If Not _sDirSeparator.Equals(mSeparartor) Then
-            DestinationDirectory = DestinationDirectory & mSeparartor
+        If Not _sDirSeparator.Equals(mSeparator) Then
+            DestinationDirectory = DestinationDirectory & mSeparator
         End If
         If Not Directory.Exists(DestinationDirectory) Then
             Directory.CreateDirectory(DestinationDirectory)
@@ -339,15 +339,15 @@ Public Class FolderTree
                 If _Dlg.InputText.Length > 0 Then
                     If File.Exists(GetFullPath(treeDirectories.SelectedNode.FullPath)) Then
                         Directory.CreateDirectory(GetFullPath(treeDirectories.SelectedNode.Parent.FullPath & _
-                         mSeparartor & _Dlg.InputText))
+                         mSeparator & _Dlg.InputText))
                         treeDirectories.SelectedNode.Parent.Nodes.Add(_Dlg.InputText)
                         treeDirectories.SelectedNode = treeDirectories.SelectedNode.Parent.LastNode
                     Else
                         If Not (treeDirectories.SelectedNode Is Nothing) Then
                             Directory.CreateDirectory(GetFullPath(treeDirectories.SelectedNode.FullPath) & _
-                             mSeparartor & _Dlg.InputText)
+                             mSeparator & _Dlg.InputText)
                         Else
-                            Directory.CreateDirectory(mSeparartor & _Dlg.InputText)
+                            Directory.CreateDirectory(mSeparator & _Dlg.InputText)
                         End If
 
                         treeDirectories.SelectedNode.Nodes.Add(_Dlg.InputText)
@@ -434,7 +434,7 @@ Public Class FolderTree
     End Sub
 
     Private Function GetFullPath(ByVal sPath As String) As String
-        If Not sPath.StartsWith(mSeparartor.ToString()) Then Return RootPath & sPath
+        If Not sPath.StartsWith(mSeparator.ToString()) Then Return RootPath & sPath
         Return sPath
     End Function
 
@@ -445,9 +445,9 @@ Public Class FolderTree
         filename = Path.GetFileName(oldPathName)
 
         If Directory.Exists(newPathName) Then
-            newpath = newPathName & mSeparartor
+            newpath = newPathName & mSeparator
         Else
-            newpath = Path.GetDirectoryName(newPathName) & mSeparartor
+            newpath = Path.GetDirectoryName(newPathName) & mSeparator
         End If
 
         If File.Exists(newpath & filename) Then
@@ -481,15 +481,14 @@ Public Class FolderTree
 
                 If _defaultIconStr.IndexOfAny(New Char() {","c}) > -1 Then
                     sFileName = _defaultIconStr.Substring(0, _defaultIconStr.IndexOf(","c))
-                    If Not sFileName.StartsWith(mSeparartor) Then
+                    If Not sFileName.StartsWith(mSeparator) Then
                         sFileName = TextDecoder.StringDecoder.da("") & sFileName
                     End If
                     Dim _iSysIcon As Int32
                     _iSysIcon = _
                      Convert.ToInt32(_defaultIconStr.Substring(_defaultIconStr.IndexOf(","c) + 1, _
                      _defaultIconStr.Length - _defaultIconStr.IndexOf(","c) - 1))
-                    Dim _responseHandle As New IntPtr
-                    _responseHandle = IntPtr.Zero
+                    Dim _responseHandle As IntPtr = IntPtr.Zero
                     ExtractIconEx(sFileName, _iSysIcon, 0, _responseHandle, 1)
 
                     lstImages.Images.Add(System.Drawing.Icon.FromHandle(_responseHandle))

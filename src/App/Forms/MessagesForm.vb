@@ -1,7 +1,7 @@
 Namespace App.Forms
     Public Class MessagesForm
 
-        Private Sub frmInbox_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Private Sub MessagesForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
             Me.MinimizeBox = False
             Me.Messages.Columns.Add(TextDecoder.StringDecoder.Decode("RgByAG8AbQA="), CInt((Me.Messages.ClientRectangle.Width / 2)), HorizontalAlignment.Left)
             Me.Messages.Columns.Add(TextDecoder.StringDecoder.Decode("RABhAHQAZQA="), CInt(((Me.Messages.ClientRectangle.Width / 2) - 2)), HorizontalAlignment.Left)
@@ -17,12 +17,12 @@ Namespace App.Forms
                 For i = 1 To UBound(AppState.AppState.AllMessages)
                     Try
                         If Not AppState.AppState.AllMessages(i).MessageDeleted And AppState.AppState.AllMessages(i).Message.Trim.Length > 0 Then
-                            Dim itmu As New ListViewItem
-                            If AppState.AppState.AllMessages(i).MessageWasRead = True Then itmu.BackColor = Color.LightSkyBlue
-                            itmu.Text = AppState.AppState.AllMessages(i).FolderName
-                            itmu.Tag = AppState.AppState.AllMessages(i).MessageID
-                            itmu.SubItems.Add(AppState.AppState.AllMessages(i).Message)
-                            Me.Messages.Items.Add(itmu)
+                            Dim item As New ListViewItem
+                            If AppState.AppState.AllMessages(i).MessageWasRead = True Then item.BackColor = Color.LightSkyBlue
+                            item.Text = AppState.AppState.AllMessages(i).FolderName
+                            item.Tag = AppState.AppState.AllMessages(i).MessageID
+                            item.SubItems.Add(AppState.AppState.AllMessages(i).Message)
+                            Me.Messages.Items.Add(item)
                         End If
                     Catch ex As Exception
                     End Try
@@ -52,7 +52,7 @@ Namespace App.Forms
 
             End Try
         End Sub
-        Private Sub frmInbox_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+        Private Sub MessagesForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
             SizeAfterKeyboard()
         End Sub
 
@@ -85,11 +85,11 @@ Namespace App.Forms
         End Sub
         Private Sub MenuItem3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem3.Click
             If AppState.AppState.SelectedMessageID > 0 Then
-                Dim Response1 As Microsoft.VisualBasic.MsgBoxResult
+                Dim answer As Microsoft.VisualBasic.MsgBoxResult
                 Try
-                    Response1 = MsgBox(TextDecoder.StringDecoder.Decode(""), MsgBoxStyle.YesNo + MsgBoxStyle.Question)
+                    answer = MsgBox(TextDecoder.StringDecoder.Decode(""), MsgBoxStyle.YesNo + MsgBoxStyle.Question)
 
-                    If Response1 = MsgBoxResult.Yes Then
+                    If answer = MsgBoxResult.Yes Then
                         AppState.AppState.FullMessageDelete = True
                         Dim a As Integer = 0
                         For a = 1 To UBound(AppState.AppState.AllMessages)

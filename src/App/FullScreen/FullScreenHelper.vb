@@ -22,7 +22,7 @@ Namespace App.FullScreen
         Const SHFS_SHOWTASKBAR = &H1
         Const SHFS_HIDETASKBAR = &H2
 
-        Private Shared Function Digsip(ByVal EnableSip As Boolean) As Boolean
+        Private Shared Function EnableSipButton(ByVal EnableSip As Boolean) As Boolean
             Dim hwndToolbar As IntPtr = FindWindow("MS_SIPBUTTON", Nothing)
             If (Not Object.Equals(hwndToolbar, IntPtr.Zero)) Then
                 If EnableSip Then
@@ -35,7 +35,7 @@ Namespace App.FullScreen
             End If
         End Function
 
-        Private Shared Function SipButonVisible(ByVal ShowLayer As Boolean) As Boolean
+        Private Shared Function TaskbarVisible(ByVal ShowLayer As Boolean) As Boolean
             Dim hwndToolbar As IntPtr = FindWindow("MS_SIPBUTTON", Nothing)
             If (Not Object.Equals(hwndToolbar, IntPtr.Zero)) Then
                 If ShowLayer Then
@@ -61,7 +61,7 @@ Namespace App.FullScreen
             End If
         End Function
 
-        Private Shared Function ForegroundSipButton(ByVal ShowLayer As Boolean) As Boolean
+        Private Shared Function SipButtonVisible(ByVal ShowLayer As Boolean) As Boolean
             Dim hWnd As IntPtr = GetForegroundWindow()
             If (Not Object.Equals(hWnd, IntPtr.Zero)) Then
                 If ShowLayer Then
@@ -74,21 +74,21 @@ Namespace App.FullScreen
             End If
         End Function
         Public Shared Sub ShowTaskbar()
-            Digsip(True)
-            SipButonVisible(True)
+            EnableSipButton(True)
+            TaskbarVisible(True)
         End Sub
         Public Shared Sub HideTaskbar()
-            SipButonVisible(False)
+            TaskbarVisible(False)
 
-            Digsip(False)
+            EnableSipButton(False)
 
         End Sub
 
         Public Shared Sub ShowSipButton()
-            ForegroundSipButton(True)
+            SipButtonVisible(True)
         End Sub
         Public Shared Sub HideSipButton()
-            ForegroundSipButton(False)
+            SipButtonVisible(False)
         End Sub
         Public Shared Sub HideStartIcon()
             StartIconVisible(False)

@@ -1,7 +1,7 @@
 Namespace App.TrayIcon
     Public Class TrayNotifier
         Private m_MessageWindow As TrayMessageWindow
-        Private m_Timeout As Integer = 5000
+        Private m_IconId As Integer = 5000
         Private Const WM_LBUTTONDOWN As Integer = &H201
         Private Const WM_TRAY_CALLBACK As Integer = &HBD1
         Private Const NIM_ADD = &H0
@@ -27,16 +27,16 @@ Namespace App.TrayIcon
         Friend Class TrayMessageWindow
             Inherits Microsoft.WindowsCE.Forms.MessageWindow
 
-            Private m_Timeout As Integer = 0
-            Private m_MessageNotification As TrayNotifier
+            Private m_IconId As Integer = 0
+            Private m_Notifier As TrayNotifier
 
             Public Sub New(ByVal Notification As TrayNotifier)
-                m_MessageNotification = Notification
+                m_Notifier = Notification
             End Sub
 
             Public WriteOnly Property ExpectedId() As Integer
                 Set(ByVal Value As Integer)
-                    m_Timeout = Value
+                    m_IconId = Value
                 End Set
             End Property
 
@@ -44,12 +44,11 @@ Namespace App.TrayIcon
 
                 If msg.Msg = WM_TRAY_CALLBACK Then
 
-                    Dim tmpLong As IntPtr = msg.LParam
-                    If (tmpLong.ToInt32 = WM_LBUTTONDOWN) Then
+                    If (msg.LParam.ToInt32 = WM_LBUTTONDOWN) Then
 
-                        If (CType(msg.WParam, IntPtr).ToInt32 = m_Timeout) Then
+                        If (msg.WParam.ToInt32 = m_IconId) Then
                             My.Forms.ChatForm.Visible = True
-                            m_MessageNotification.RemoveIcon()
+                            m_Notifier.RemoveIcon()
                         End If
                     End If
                 End If
@@ -58,19 +57,19 @@ Namespace App.TrayIcon
         Public Sub New()
             MyBase.New()
             m_MessageWindow = New TrayMessageWindow(Me)
-            m_MessageWindow.ExpectedId = Me.m_Timeout
+            m_MessageWindow.ExpectedId = Me.m_IconId
         End Sub
 
         Public Sub AddIcon(ByVal hIcon As IntPtr)
-            TrayMessage(m_MessageWindow.Hwnd, NIM_ADD, Convert.ToUInt32(m_Timeout), hIcon)
+            TrayMessage(m_MessageWindow.Hwnd, NIM_ADD, Convert.ToUInt32(m_IconId), hIcon)
         End Sub
 
         Public Sub RemoveIcon()
-            TrayMessage(m_MessageWindow.Hwnd, NIM_DELETE, Convert.ToUInt32(m_Timeout), IntPtr.Zero)
+            TrayMessage(m_MessageWindow.Hwnd, NIM_DELETE, Convert.ToUInt32(m_IconId), IntPtr.Zero)
         End Sub
 
         Public Sub ModifyIcon(ByVal hIcon As IntPtr)
-            TrayMessage(m_MessageWindow.Hwnd, NIM_MODIFY, Convert.ToUInt32(m_Timeout), hIcon)
+            TrayMessage(m_MessageWindow.Hwnd, NIM_MODIFY, Convert.ToUInt32(m_IconId), hIcon)
         End Sub
 
         Private Sub TrayMessage(ByVal hwnd As IntPtr, ByVal dwMessage As Integer, ByVal uID As UInteger, ByVal hIcon As IntPtr)
@@ -82,7 +81,7 @@ Namespace App.TrayIcon
             data.CallbackMessage = Convert.ToUInt32(WM_TRAY_CALLBACK)
             data.Flags = Convert.ToUInt32(3)
             data.uID = uID
-            Dim result As Integer = Shell_NotifyIcon(dwMessage, data)
+            Shell_NotifyIcon(dwMessage, data)
         End Sub
     End Class
 End Namespace
