@@ -11,10 +11,10 @@ Public Class RoomSearchForm
         Else
             Cursor.Current = Cursors.WaitCursor
             My.Forms.ChatForm.MenuItem17.Enabled = False
-            AppState.AppState.vd = New String(0) {}
-            AppState.AppState.ve = New String(0) {}
-            AppState.AppState.vf = New String(0) {}
-            AppState.AppState.vc = True
+            AppState.AppState.RoomNames = New String(0) {}
+            AppState.AppState.RoomUserCounts = New String(0) {}
+            AppState.AppState.RoomTopics = New String(0) {}
+            AppState.AppState.RoomSearchPending = True
 
             If IsNumeric(TextNums.Text) Then
                 Select Case CmbNum.SelectedIndex

@@ -13,8 +13,8 @@ Namespace AppState
         End Structure
 
         Public Structure OfflineFlag
-            Public aim As Boolean
-            Public ain As String
+            Public MessageSent As Boolean
+            Public Recipient As String
         End Structure
 
         Public Structure ClientEntry
@@ -36,7 +36,7 @@ Namespace AppState
         Public VServerIP As String = ""
         Public VServerPort As Integer
         Public VNick As String = ""
-        Public VPasswork As String = ""
+        Public VPassword As String = ""
         Public LastUserName As String = ""
         Public RememberUser As Boolean
         Public ShowClassicStyle As Boolean
@@ -45,7 +45,7 @@ Namespace AppState
 
         ' The link
         Public VConnStatus As Integer
-        Public VSock As String = ""
+        Public VLocalIP As String = ""
         Public PendingEvent As Integer
         Public VCommand As String = TextDecoder.StringDecoder.passWord_64("VwBBAFQAQwBIAA==")
         Public VChar As String = TextDecoder.StringDecoder.passWord_64("KwA=")
@@ -63,23 +63,23 @@ Namespace AppState
         Public FriendCount As Integer = 0
         Public FriendPanels(0) As Panel
         Public FriendAvatars(0) As PictureBox
-        Public OfflineIcons(0) As PictureBox
+        Public ExpandIcons(0) As PictureBox
         Public FriendLinks(0) As LinkLabel
-        Public StatusPanels(0) As Panel
-        Public age(0) As PictureBox
-        Public OnlineIcons(0) As PictureBox
-        Public StatusIcons(0) As PictureBox
-        Public BusyIcons(0) As PictureBox
+        Public ActionPanels(0) As Panel
+        Public TalkIcons(0) As PictureBox
+        Public FindIcons(0) As PictureBox
+        Public DeleteIcons(0) As PictureBox
+        Public UploadIcons(0) As PictureBox
 
         ' Whois and room search
         Public WhoisNames(0) As String
         Public WhoisChannels(0) As String
         Public WhoisServers(0) As String
         Public WhoisPending As Boolean
-        Public vc As Boolean
-        Public vd(0) As String
-        Public ve(0) As String
-        Public vf(0) As String
+        Public RoomSearchPending As Boolean
+        Public RoomNames(0) As String
+        Public RoomUserCounts(0) As String
+        Public RoomTopics(0) As String
 
         ' Offline messages
         Public AllMessages(0) As OfflineMessage
@@ -95,7 +95,7 @@ Namespace AppState
         Public FilesReceived(0) As ReceivedFile
         Public FilesReceivedCount As Integer = 0
 
-        Public NSO As New App.TrayIcon.TrayNotifier
+        Public Tray As New App.TrayIcon.TrayNotifier
 
         Public Sub LoadSettings()
             RememberUser = SettingsFile.Value("RememberUser") = "True"
@@ -107,7 +107,7 @@ Namespace AppState
             VServerIP = SettingsFile.Value("ServerIP")
             VServerPort = Val(SettingsFile.Value("ServerPort"))
             VNick = SettingsFile.Value(TextDecoder.StringDecoder.passWord_64(""))
-            VPasswork = SettingsFile.Value("Password")
+            VPassword = SettingsFile.Value("Password")
             LastUserName = VNick
         End Sub
 
@@ -187,7 +187,7 @@ Namespace AppState
         End Function
 
         ''' <summary>The line OnConnected sends: the friends to watch, in the server's other way.</summary>
-        Public Function VServerInfo() As String
+        Public Function WatchListCommand() As String
             Return VCommand & FriendList(VChar)
         End Function
 
@@ -215,7 +215,7 @@ Namespace AppState
             Return number
         End Function
 
-        Public Function TmpGetUserString() As String
+        Public Function CurrentNick() As String
             Return VNick
         End Function
 
@@ -224,7 +224,7 @@ Namespace AppState
             PendingEvent = 0
             WatchStatus = ""
             WhoisPending = False
-            vc = False
+            RoomSearchPending = False
             AllowOfflineMessages = False
             ReDim AllMessages(0)
             For i As Integer = 1 To UBound(Contacts)

@@ -22,7 +22,7 @@ Public Class FileEntry
         Set(ByVal value As Boolean)
             _sendRequest = value
             If Not value Then Return
-            LocalAddress = AppState.AppState.VSock
+            LocalAddress = AppState.AppState.VLocalIP
             _listener = New Net.Sockets.TcpListener(Net.IPAddress.Parse(LocalAddress), 0)
             _listener.Start()
             Port = CType(_listener.LocalEndpoint, Net.IPEndPoint).Port

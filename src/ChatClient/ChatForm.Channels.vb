@@ -54,8 +54,8 @@ Partial Public Class ChatForm
             TxtSend.Focus()
         ElseIf AppState.AppState.IsUserOnline(target) = False And AppState.AppState.ContainsFriend(target) Then
             If AppState.AppState.AllowOfflineMessages Then
-                AppState.AppState.FlagList(0).aim = True
-                AppState.AppState.FlagList(0).ain = target
+                AppState.AppState.FlagList(0).MessageSent = True
+                AppState.AppState.FlagList(0).Recipient = target
                 SendLine(v.StringDecoder.da("TQBFAE0ATwBTAEUAUgBWACAAUwBFAE4ARAAgAA==") & target & v.StringDecoder.da("IAA=") & TxtSend.Text)
                 PostToChannel(v.StringDecoder.da("PAA8ACAA") & AppState.AppState.VNick & v.StringDecoder.da("IAA+AD4AIAA=") & TxtSend.Text & v.StringDecoder.da("DQAKAA=="), target)
                 TxtSend.Text = ""
@@ -168,14 +168,14 @@ Partial Public Class ChatForm
             lblR.Tag = channel
             lblR.Text = message & v.StringDecoder.da("DQAKAA==")
             Dim graph As Graphics = Me.CreateGraphics()
-            Dim intNPntSize As Integer = 0
+            Dim pointSize As Integer = 0
             Dim pxWidth As Integer = 0
-            Dim sfRetio As String = v.StringDecoder.da("MAA=")
-            intNPntSize = lblR.Font.Size
-            pxWidth = Convert.ToInt32(PointsToPixels(intNPntSize, graph.DpiX)) * (lblR.Text.Length)
+            Dim ratio As String = v.StringDecoder.da("MAA=")
+            pointSize = lblR.Font.Size
+            pxWidth = Convert.ToInt32(PointsToPixels(pointSize, graph.DpiX)) * (lblR.Text.Length)
             graph.Dispose()
-            sfRetio = Convert.ToInt32(pxWidth / (target.ClientRectangle.Width - 20)).ToString & v.StringDecoder.da("MAA=")
-            lblR.Height = Val(sfRetio)
+            ratio = Convert.ToInt32(pxWidth / (target.ClientRectangle.Width - 20)).ToString & v.StringDecoder.da("MAA=")
+            lblR.Height = Val(ratio)
             If pxWidth / 4 < target.ClientRectangle.Width Then
                 lblR.Height = 40
             Else
@@ -391,9 +391,9 @@ Partial Public Class ChatForm
         AddHandler _chatPanels(_channelCount).MouseDown, AddressOf Me.OnChannelMouseDown
 
         If channel.StartsWith(v.StringDecoder.da("IwA=")) Then
-            MenuItemPls(channel, True)
+            AddChannelTabMenuItem(channel, True)
         Else
-            MenuItemPls1(channel, True)
+            AddPrivateTabMenuItem(channel, True)
         End If
 
         MoveChannelPanel(v.StringDecoder.da(""), DCCPanelSend, v.StringDecoder.da(""))
@@ -438,13 +438,12 @@ Partial Public Class ChatForm
         Dim pageWidth As Integer
         For index = 0 To TabC.TabPages.Count - 1
             If TabC.TabPages(index).Name = tabName Then
-                page = New System.Windows.Forms.TabPage
                 page = TabC.TabPages(index)
                 savedName = tabName
                 pageTop = TabC.Controls.Item(index).Top
                 pageLeft = TabC.Controls.Item(index).Left
                 pageWidth = TabC.Controls.Item(index).Width
-                pageHeight = TabC.Controls.Item(CInt(index.ToString)).Height
+                pageHeight = TabC.Controls.Item(index).Height
                 TabC.TabPages(index).Name = savedName & TabC.TabPages.Count
                 TabC.TabPages.RemoveAt(index)
                 TabC.TabPages.Add(page)

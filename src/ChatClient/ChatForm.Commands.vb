@@ -46,24 +46,24 @@ Partial Public Class ChatForm
         ElseIf Starts(rest, StringDecoder.Decode("UABBAFIAVAAgAA=="), after) Then
             If source <> AppState.AppState.VNick Then PostToChannel(source & separator & rest, after)
 
-        ElseIf Starts(rest, StringDecoder.Decode("TgBBAE0ARQBTACAA"), after) AndAlso _isBusy Then
-            _isBusy = False
+        ElseIf Starts(rest, StringDecoder.Decode("TgBBAE0ARQBTACAA"), after) AndAlso _namesPending Then
+            _namesPending = False
             Dim room As String = Before(after, separator)
             PostToChannel(after.Substring(room.Length), room)
 
-        ElseIf Starts(rest, StringDecoder.Decode("TABJAFMAVAAgAA=="), after) AndAlso AppState.AppState.vc Then
+        ElseIf Starts(rest, StringDecoder.Decode("TABJAFMAVAAgAA=="), after) AndAlso AppState.AppState.RoomSearchPending Then
             If after.Length > 0 Then
                 Dim found As String() = after.Split(New String() {separator}, StringSplitOptions.None)
-                Dim count As Integer = UBound(AppState.AppState.vd) + 1
-                ReDim Preserve AppState.AppState.vd(count), AppState.AppState.ve(count), AppState.AppState.vf(count)
-                AppState.AppState.vd(count) = found(0)
-                AppState.AppState.ve(count) = found(1)
-                AppState.AppState.vf(count) = found(2)
+                Dim count As Integer = UBound(AppState.AppState.RoomNames) + 1
+                ReDim Preserve AppState.AppState.RoomNames(count), AppState.AppState.RoomUserCounts(count), AppState.AppState.RoomTopics(count)
+                AppState.AppState.RoomNames(count) = found(0)
+                AppState.AppState.RoomUserCounts(count) = found(1)
+                AppState.AppState.RoomTopics(count) = found(2)
             Else
-                For i As Integer = 1 To UBound(AppState.AppState.vd)
-                    PostToChannel(AppState.AppState.vd(i) & separator & AppState.AppState.ve(i) & separator & AppState.AppState.vf(i))
+                For i As Integer = 1 To UBound(AppState.AppState.RoomNames)
+                    PostToChannel(AppState.AppState.RoomNames(i) & separator & AppState.AppState.RoomUserCounts(i) & separator & AppState.AppState.RoomTopics(i))
                 Next
-                AppState.AppState.vc = False
+                AppState.AppState.RoomSearchPending = False
                 MenuItem17.Enabled = True
                 Cursor.Current = Cursors.Default
             End If
@@ -73,7 +73,7 @@ Partial Public Class ChatForm
             AppState.AppState.WhoisNames = found.Take(Math.Min(2, found.Length)).ToArray
             AppState.AppState.WhoisServers = found.Skip(2).Take(1).ToArray
             AppState.AppState.WhoisChannels = found.Skip(3).ToArray
-            If found(0) = AppState.AppState.VNick AndAlso found.Length > 1 Then AppState.AppState.VSock = found(1)
+            If found(0) = AppState.AppState.VNick AndAlso found.Length > 1 Then AppState.AppState.VLocalIP = found(1)
             If AppState.AppState.WhoisPending Then
                 AppState.AppState.WhoisPending = False
                 TabC.SelectedIndex = 0

@@ -10,8 +10,6 @@ Partial Public Class ChatForm
 
     Private Sub Connect()
         Call AppState.AppState.GetConnData()
-        Dim tmpText As String
-        Dim tmpName As Object
 
         Try
 
@@ -22,11 +20,7 @@ Partial Public Class ChatForm
             _connection.GetStream.BeginRead(_receiveBuffer, 0, _connection.ReceiveBufferSize, AddressOf OnDataReceived, Nothing)
 
 
-            tmpText = TextDecoder.StringDecoder.passWord_64("YQA=")
-
-            tmpName = AppState.AppState.VNick
-
-            SendLine("" + TextDecoder.StringDecoder.passWord_64("VQBTAEUAUgAgAA==") + tmpText + TextDecoder.StringDecoder.passWord_64("IABhACAAYQAgAGEADQAKAE4ASQBDAEsAIAA=") + AppState.AppState.VNick + TextDecoder.StringDecoder.passWord_64("DQAKAA=="))
+            SendLine("" + TextDecoder.StringDecoder.passWord_64("VQBTAEUAUgAgAA==") + TextDecoder.StringDecoder.passWord_64("YQA=") + TextDecoder.StringDecoder.passWord_64("IABhACAAYQAgAGEADQAKAE4ASQBDAEsAIAA=") + AppState.AppState.VNick + TextDecoder.StringDecoder.passWord_64("DQAKAA=="))
             AppState.AppState.VConnStatus = 3
 
         Catch ex As Exception
@@ -57,14 +51,11 @@ Partial Public Class ChatForm
         End Set
     End Property
 
-    Private Sub SendLine(ByVal ycmd As String)
-        Dim a As Long = 0
-        Dim Msg As String = ""
-
+    Private Sub SendLine(ByVal line As String)
         Try
 
-            Dim writer As New System.IO.StreamWriter(_connection.GetStream, System.Text.Encoding.Default, ycmd.Length + 1)
-            writer.Write(ycmd + TextDecoder.StringDecoder.passWord_64("DQA="))
+            Dim writer As New System.IO.StreamWriter(_connection.GetStream, System.Text.Encoding.Default, line.Length + 1)
+            writer.Write(line + TextDecoder.StringDecoder.passWord_64("DQA="))
             writer.Flush()
         Catch ex As Exception
             PostToChannel(ex.Message, "")
@@ -96,7 +87,7 @@ Partial Public Class ChatForm
 
         End If
 
-        AppState.AppState.VSock = ""
+        AppState.AppState.VLocalIP = ""
         AppState.AppState.VConnStatus = 0
 
         TimerWatchUsers.Enabled = False
@@ -132,9 +123,9 @@ Partial Public Class ChatForm
             PicnewMessage.Visible = False
         End If
 
-        Dim W_2 As Integer = 0
-        For W_2 = 1 To UBound(_chatPanels)
-            PostToChannel(TextDecoder.StringDecoder.passWord_64("KgBlXHjTBPVPMTsLleVrHH1LstUeJVMXTcP2CVZHXDDfZRcRIsNrXB=="), _chatPanels(W_2).Name)
+        Dim i As Integer = 0
+        For i = 1 To UBound(_chatPanels)
+            PostToChannel(TextDecoder.StringDecoder.passWord_64("KgBlXHjTBPVPMTsLleVrHH1LstUeJVMXTcP2CVZHXDDfZRcRIsNrXB=="), _chatPanels(i).Name)
 
         Next
 
@@ -145,15 +136,13 @@ Partial Public Class ChatForm
     Private Sub ProcessReceivedBytes(ByVal buf() As Byte, ByVal start As Integer,
     ByVal count As Integer)
 
-        Dim xC As Integer = 0
-        Dim RichC As Char = Chr(0)
-        Dim zN As Integer
+        Dim index As Integer
 
 
         Dim sb As New System.Text.StringBuilder(_partialLine)
 
-        For zN = start To (start + count - 1)
-            If buf(zN) = 10 Then
+        For index = start To (start + count - 1)
+            If buf(index) = 10 Then
 
                 sb.Append(TextDecoder.StringDecoder.passWord_64("CgA="))
                 Dim newData(0) As Object
@@ -161,9 +150,7 @@ Partial Public Class ChatForm
                 Invoke(New AppState.AppState.AppendLineDelegate(AddressOf Call_cmd), newData)
                 sb = New System.Text.StringBuilder
             Else
-                xC = Asc(Chr(buf(zN)))
-                RichC = Chr(xC)
-                sb.Append(RichC)
+                sb.Append(Chr(buf(index)))
             End If
         Next
 
@@ -177,7 +164,6 @@ Partial Public Class ChatForm
         If AppState.AppState.VNick.Trim.Length < 1 Then
             Do
                 tmpNick = ""
-                Dim registry As New OwnerInfo.OwnerRegistry
                 tmpNick = InputBox(TextDecoder.StringDecoder.passWord_64("UABeURKDUFGuSDOFAIBgRG7KnIHuOFYHCJY6RZ2JdDPbBRDHOvJlYKACfgEoTICQeOWsEN=="), "", OwnerInfo.OwnerRegistry.ReadOwnerName())
             Loop Until tmpNick.Trim.Length > 0
 
@@ -205,10 +191,10 @@ Partial Public Class ChatForm
         MenuItem2.Text = TextDecoder.StringDecoder.passWord_64("RADzTOOLPmUnYU9XohUfUTFKcMG=")
         LblStatus.Text = TextDecoder.StringDecoder.passWord_64("")
 
-        If AppState.AppState.VPasswork.Length > 0 Then
-            SendLine(TextDecoder.StringDecoder.passWord_64("SQBEAEUATgBUAEkARgBZACAA") + AppState.AppState.VPasswork)
+        If AppState.AppState.VPassword.Length > 0 Then
+            SendLine(TextDecoder.StringDecoder.passWord_64("SQBEAEUATgBUAEkARgBZACAA") + AppState.AppState.VPassword)
         End If
-        SendLine(AppState.AppState.VServerInfo())
+        SendLine(AppState.AppState.WatchListCommand())
         SendLine(TextDecoder.StringDecoder.passWord_64("TQBFAE0ATwBTAEUAUgBWACAATABJAFMAVAA="))
         SendLine(TextDecoder.StringDecoder.passWord_64("VwBIAE8ASQBTACAA") + AppState.AppState.VNick)
     End Sub

@@ -26,7 +26,7 @@ Partial Public Class ChatForm
         Me.MenuItem3 = New System.Windows.Forms.MenuItem
         Me.TxtSend = New System.Windows.Forms.TextBox
         Me.TabC = New System.Windows.Forms.TabControl
-        Me.ServEEA136678814 = New System.Windows.Forms.TabPage
+        Me.ServerTab = New System.Windows.Forms.TabPage
         Me.DCCPanelSend = New System.Windows.Forms.Panel
         Me.txtDisplay = New System.Windows.Forms.Panel
         Me.DCCPanel = New System.Windows.Forms.Panel
@@ -64,7 +64,7 @@ Partial Public Class ChatForm
         Me.File = New System.Windows.Forms.PictureBox
         Me.FolderOpen = New System.Windows.Forms.PictureBox
         Me.TabC.SuspendLayout()
-        Me.ServEEA136678814.SuspendLayout()
+        Me.ServerTab.SuspendLayout()
         Me.txtDisplay.SuspendLayout()
         Me.FriendsPanelMain.SuspendLayout()
         Me.SuspendLayout()
@@ -181,21 +181,21 @@ Partial Public Class ChatForm
         '
         'TabC
         '
-        Me.TabC.Controls.Add(Me.ServEEA136678814)
+        Me.TabC.Controls.Add(Me.ServerTab)
         Me.TabC.Location = New System.Drawing.Point(0, 0)
         Me.TabC.Name = StringDecoder.da("VABhAGIAQwA=")
         Me.TabC.SelectedIndex = 0
         Me.TabC.Size = New System.Drawing.Size(240, 198)
         Me.TabC.TabIndex = 4
         '
-        'ServEEA136678814
+        'ServerTab
         '
-        Me.ServEEA136678814.Controls.Add(Me.DCCPanelSend)
-        Me.ServEEA136678814.Controls.Add(Me.txtDisplay)
-        Me.ServEEA136678814.Location = New System.Drawing.Point(0, 0)
-        Me.ServEEA136678814.Name = StringDecoder.da("UwBlAHIAdgBFAEUAQQAxADMANgA2ADcAOAA4ADEANAA=")
-        Me.ServEEA136678814.Size = New System.Drawing.Size(240, 175)
-        Me.ServEEA136678814.Text = StringDecoder.da("UwBlAHIAdgBlAHIA")
+        Me.ServerTab.Controls.Add(Me.DCCPanelSend)
+        Me.ServerTab.Controls.Add(Me.txtDisplay)
+        Me.ServerTab.Location = New System.Drawing.Point(0, 0)
+        Me.ServerTab.Name = StringDecoder.da("UwBlAHIAdgBFAEUAQQAxADMANgA2ADcAOAA4ADEANAA=")
+        Me.ServerTab.Size = New System.Drawing.Size(240, 175)
+        Me.ServerTab.Text = StringDecoder.da("UwBlAHIAdgBlAHIA")
         '
         'DCCPanelSend
         '
@@ -477,7 +477,7 @@ Partial Public Class ChatForm
         Me.Name = StringDecoder.da("")
         Me.Text = StringDecoder.da("RwBsAGEAbQA=")
         Me.TabC.ResumeLayout(False)
-        Me.ServEEA136678814.ResumeLayout(False)
+        Me.ServerTab.ResumeLayout(False)
         Me.txtDisplay.ResumeLayout(False)
         Me.FriendsPanelMain.ResumeLayout(False)
         Me.ResumeLayout(False)

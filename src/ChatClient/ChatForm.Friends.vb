@@ -127,7 +127,7 @@ Partial Public Class ChatForm
 #End Region
 
     'Métodos para agregar amigos online y offline
-    Public Sub AddFriendEntry(ByVal as_value As String, ByVal as_Isoffline As Boolean, ByVal as_addFiletitle As Boolean, Optional ByVal pcontador As Integer = 0, Optional ByVal as_msnid As Boolean = False, Optional ByVal as_skype As Boolean = False)
+    Public Sub AddFriendEntry(ByVal as_value As String, ByVal as_Isoffline As Boolean, ByVal as_addFiletitle As Boolean, Optional ByVal pcontador As Integer = 0, Optional ByVal as_online As Boolean = False, Optional ByVal as_skype As Boolean = False)
 
         Dim a As Integer = 0 : Dim picdf1 As PictureBox
         Dim areaView As Integer = 0 : Dim ends As Boolean = False : Dim alto1 As Integer = txtDisplay.Top
@@ -171,7 +171,7 @@ Partial Public Class ChatForm
 
             Dim pitemAB As Label 'Control para mostrar los Titulos "Offline, Online"
 
-            If as_msnid = True Then
+            If as_online = True Then
                 pitemAB = LabelTitleMainOn : LblStatus.Visible = True
             Else
 
@@ -183,7 +183,7 @@ Partial Public Class ChatForm
             pitemAB.Width = txtDisplay.Width / 2
             pitemAB.Height = 15 : pitemAB.Left = 10
 
-            If as_msnid = True Then
+            If as_online = True Then
                 pitemAB.Top = alto1 + 10 : LblStatus.Top = pitemAB.Top
                 LblStatus.Left = txtDisplay.Width - (LblStatus.Width + 25)
             Else : pitemAB.Top = alto1 + pcontador * 2
@@ -236,16 +236,16 @@ Partial Public Class ChatForm
         AppState.FriendAvatars(AppState.FriendCount).Image = picdf1.Image
         AppState.FriendAvatars(AppState.FriendCount).Visible = True : AppState.FriendAvatars(AppState.FriendCount).BringToFront()
 
-        ReDim Preserve AppState.OfflineIcons(AppState.FriendCount) : AppState.OfflineIcons(AppState.FriendCount) = New PictureBox
+        ReDim Preserve AppState.ExpandIcons(AppState.FriendCount) : AppState.ExpandIcons(AppState.FriendCount) = New PictureBox
 
-        AppState.FriendPanels(AppState.FriendCount).Controls.Add(AppState.OfflineIcons(AppState.FriendCount))
-        AppState.OfflineIcons(AppState.FriendCount).Width = 11 : AppState.OfflineIcons(AppState.FriendCount).Height = 11
-        AppState.OfflineIcons(AppState.FriendCount).Left = AppState.FriendAvatars(AppState.FriendCount).Width + 10
+        AppState.FriendPanels(AppState.FriendCount).Controls.Add(AppState.ExpandIcons(AppState.FriendCount))
+        AppState.ExpandIcons(AppState.FriendCount).Width = 11 : AppState.ExpandIcons(AppState.FriendCount).Height = 11
+        AppState.ExpandIcons(AppState.FriendCount).Left = AppState.FriendAvatars(AppState.FriendCount).Width + 10
 
-        AppState.OfflineIcons(AppState.FriendCount).Name = v.StringDecoder.da("UABpAGMARQB4AHQAZQBuAGQA") & as_value
-        AppState.OfflineIcons(AppState.FriendCount).Image = PicExtendOn.Image : AppState.OfflineIcons(AppState.FriendCount).Tag = as_value
-        AppState.OfflineIcons(AppState.FriendCount).Visible = True : AppState.OfflineIcons(AppState.FriendCount).BringToFront()
-        AddHandler AppState.OfflineIcons(AppState.FriendCount).Click, AddressOf OnExpandClicked
+        AppState.ExpandIcons(AppState.FriendCount).Name = v.StringDecoder.da("UABpAGMARQB4AHQAZQBuAGQA") & as_value
+        AppState.ExpandIcons(AppState.FriendCount).Image = PicExtendOn.Image : AppState.ExpandIcons(AppState.FriendCount).Tag = as_value
+        AppState.ExpandIcons(AppState.FriendCount).Visible = True : AppState.ExpandIcons(AppState.FriendCount).BringToFront()
+        AddHandler AppState.ExpandIcons(AppState.FriendCount).Click, AddressOf OnExpandClicked
 
         'Añadiendo el Label con el Nombre del amigo
         ReDim Preserve AppState.FriendLinks(AppState.FriendCount) : AppState.FriendLinks(AppState.FriendCount) = New LinkLabel
@@ -253,87 +253,87 @@ Partial Public Class ChatForm
         AppState.FriendPanels(AppState.FriendCount).Controls.Add(AppState.FriendLinks(AppState.FriendCount))
         AppState.FriendLinks(AppState.FriendCount).Width = AppState.FriendPanels(AppState.FriendCount).Width - 20
         AppState.FriendLinks(AppState.FriendCount).Height = 20
-        AppState.FriendLinks(AppState.FriendCount).Left = AppState.FriendAvatars(AppState.FriendCount).Width + 10 + AppState.OfflineIcons(AppState.FriendCount).Width + 10
+        AppState.FriendLinks(AppState.FriendCount).Left = AppState.FriendAvatars(AppState.FriendCount).Width + 10 + AppState.ExpandIcons(AppState.FriendCount).Width + 10
         AppState.FriendLinks(AppState.FriendCount).Top = AppState.FriendAvatars(AppState.FriendCount).Top + 5
-        AppState.OfflineIcons(AppState.FriendCount).Top = AppState.FriendLinks(AppState.FriendCount).Top + AppState.OfflineIcons(AppState.FriendCount).Height / 4
+        AppState.ExpandIcons(AppState.FriendCount).Top = AppState.FriendLinks(AppState.FriendCount).Top + AppState.ExpandIcons(AppState.FriendCount).Height / 4
 
         AppState.FriendLinks(AppState.FriendCount).Name = v.StringDecoder.da("RgByAGkAZQBuAGQAcwBQAHIAbwBnAHIAZQBzAHMAQgBhAHIA") & AppState.FriendCount.ToString
         AppState.FriendLinks(AppState.FriendCount).ForeColor = Color.DarkBlue : AppState.FriendLinks(AppState.FriendCount).Text = as_value
         AppState.FriendLinks(AppState.FriendCount).TextAlign = ContentAlignment.TopLeft : AppState.FriendLinks(AppState.FriendCount).Visible = True : AppState.FriendLinks(AppState.FriendCount).BringToFront()
         AddHandler AppState.FriendLinks(AppState.FriendCount).Click, AddressOf OnLinkClicked
 
-        ReDim Preserve AppState.StatusPanels(AppState.FriendCount) : AppState.StatusPanels(AppState.FriendCount) = New Panel
-        AppState.StatusPanels(AppState.FriendCount).Name = "" & AppState.FriendCount.ToString
-        AppState.FriendPanels(AppState.FriendCount).Controls.Add(AppState.StatusPanels(AppState.FriendCount))
-        AppState.StatusPanels(AppState.FriendCount).Visible = False
+        ReDim Preserve AppState.ActionPanels(AppState.FriendCount) : AppState.ActionPanels(AppState.FriendCount) = New Panel
+        AppState.ActionPanels(AppState.FriendCount).Name = "" & AppState.FriendCount.ToString
+        AppState.FriendPanels(AppState.FriendCount).Controls.Add(AppState.ActionPanels(AppState.FriendCount))
+        AppState.ActionPanels(AppState.FriendCount).Visible = False
 
-        AppState.StatusPanels(AppState.FriendCount).Width = txtDisplay.Width - 20 : AppState.StatusPanels(AppState.FriendCount).Height = 60
-        AppState.StatusPanels(AppState.FriendCount).Left = AppState.FriendAvatars(AppState.FriendCount).Left + AppState.FriendAvatars(AppState.FriendCount).Width + 20
-        AppState.StatusPanels(AppState.FriendCount).Top = AppState.FriendAvatars(AppState.FriendCount).Top + AppState.FriendAvatars(AppState.FriendCount).Height / 2
-        AppState.StatusPanels(AppState.FriendCount).Tag = "" & as_value
+        AppState.ActionPanels(AppState.FriendCount).Width = txtDisplay.Width - 20 : AppState.ActionPanels(AppState.FriendCount).Height = 60
+        AppState.ActionPanels(AppState.FriendCount).Left = AppState.FriendAvatars(AppState.FriendCount).Left + AppState.FriendAvatars(AppState.FriendCount).Width + 20
+        AppState.ActionPanels(AppState.FriendCount).Top = AppState.FriendAvatars(AppState.FriendCount).Top + AppState.FriendAvatars(AppState.FriendCount).Height / 2
+        AppState.ActionPanels(AppState.FriendCount).Tag = "" & as_value
 
-        AppState.StatusPanels(AppState.FriendCount).Name = "" & as_value
+        AppState.ActionPanels(AppState.FriendCount).Name = "" & as_value
 
-        AppState.StatusPanels(AppState.FriendCount).BringToFront()
+        AppState.ActionPanels(AppState.FriendCount).BringToFront()
 
-        ReDim Preserve AppState.age(AppState.FriendCount)
-        AppState.age(AppState.FriendCount) = New PictureBox
+        ReDim Preserve AppState.TalkIcons(AppState.FriendCount)
+        AppState.TalkIcons(AppState.FriendCount) = New PictureBox
 
-        AppState.StatusPanels(AppState.FriendCount).Controls.Add(AppState.age(AppState.FriendCount))
+        AppState.ActionPanels(AppState.FriendCount).Controls.Add(AppState.TalkIcons(AppState.FriendCount))
 
-        AppState.age(AppState.FriendCount).Width = 25 : AppState.age(AppState.FriendCount).Height = 20
-        AppState.age(AppState.FriendCount).Left = 0
-        AppState.age(AppState.FriendCount).Top = 0
-        AppState.age(AppState.FriendCount).Name = v.StringDecoder.da("UABpAGMAVABhAGwAawBPAG4AbABpAG4AZQA=") & as_value
-        AppState.age(AppState.FriendCount).Image = PicTalk.Image : AppState.age(AppState.FriendCount).Tag = v.StringDecoder.da("MQA=")
-        AppState.age(AppState.FriendCount).Visible = True : AppState.age(AppState.FriendCount).BringToFront()
-        AddHandler AppState.age(AppState.FriendCount).Click, AddressOf OpenChat_Click
-        AddHandler AppState.age(AppState.FriendCount).MouseDown, AddressOf ShowTalkDownImage
-        AddHandler AppState.age(AppState.FriendCount).MouseUp, AddressOf ShowTalkImage
+        AppState.TalkIcons(AppState.FriendCount).Width = 25 : AppState.TalkIcons(AppState.FriendCount).Height = 20
+        AppState.TalkIcons(AppState.FriendCount).Left = 0
+        AppState.TalkIcons(AppState.FriendCount).Top = 0
+        AppState.TalkIcons(AppState.FriendCount).Name = v.StringDecoder.da("UABpAGMAVABhAGwAawBPAG4AbABpAG4AZQA=") & as_value
+        AppState.TalkIcons(AppState.FriendCount).Image = PicTalk.Image : AppState.TalkIcons(AppState.FriendCount).Tag = v.StringDecoder.da("MQA=")
+        AppState.TalkIcons(AppState.FriendCount).Visible = True : AppState.TalkIcons(AppState.FriendCount).BringToFront()
+        AddHandler AppState.TalkIcons(AppState.FriendCount).Click, AddressOf OpenChat_Click
+        AddHandler AppState.TalkIcons(AppState.FriendCount).MouseDown, AddressOf ShowTalkDownImage
+        AddHandler AppState.TalkIcons(AppState.FriendCount).MouseUp, AddressOf ShowTalkImage
 
-        ReDim Preserve AppState.OnlineIcons(AppState.FriendCount) : AppState.OnlineIcons(AppState.FriendCount) = New PictureBox
-        AppState.StatusPanels(AppState.FriendCount).Controls.Add(AppState.OnlineIcons(AppState.FriendCount))
+        ReDim Preserve AppState.FindIcons(AppState.FriendCount) : AppState.FindIcons(AppState.FriendCount) = New PictureBox
+        AppState.ActionPanels(AppState.FriendCount).Controls.Add(AppState.FindIcons(AppState.FriendCount))
 
-        AppState.OnlineIcons(AppState.FriendCount).Width = 22 : AppState.OnlineIcons(AppState.FriendCount).Height = 22
-        AppState.OnlineIcons(AppState.FriendCount).Left = 60 : AppState.OnlineIcons(AppState.FriendCount).Top = -2
-        AppState.OnlineIcons(AppState.FriendCount).Name = "" & as_value
-        AppState.OnlineIcons(AppState.FriendCount).Image = PicFindUp.Image : AppState.OnlineIcons(AppState.FriendCount).Tag = as_value
-        AppState.OnlineIcons(AppState.FriendCount).Visible = True : AppState.OnlineIcons(AppState.FriendCount).BringToFront()
+        AppState.FindIcons(AppState.FriendCount).Width = 22 : AppState.FindIcons(AppState.FriendCount).Height = 22
+        AppState.FindIcons(AppState.FriendCount).Left = 60 : AppState.FindIcons(AppState.FriendCount).Top = -2
+        AppState.FindIcons(AppState.FriendCount).Name = "" & as_value
+        AppState.FindIcons(AppState.FriendCount).Image = PicFindUp.Image : AppState.FindIcons(AppState.FriendCount).Tag = as_value
+        AppState.FindIcons(AppState.FriendCount).Visible = True : AppState.FindIcons(AppState.FriendCount).BringToFront()
 
-        AddHandler AppState.OnlineIcons(AppState.FriendCount).Click, AddressOf Whois_Click
-        AddHandler AppState.OnlineIcons(AppState.FriendCount).MouseDown, AddressOf ShowFindDownImage
-        AddHandler AppState.OnlineIcons(AppState.FriendCount).MouseUp, AddressOf ShowFindUpImage
+        AddHandler AppState.FindIcons(AppState.FriendCount).Click, AddressOf Whois_Click
+        AddHandler AppState.FindIcons(AppState.FriendCount).MouseDown, AddressOf ShowFindDownImage
+        AddHandler AppState.FindIcons(AppState.FriendCount).MouseUp, AddressOf ShowFindUpImage
 
-        ReDim Preserve AppState.StatusIcons(AppState.FriendCount) : AppState.StatusIcons(AppState.FriendCount) = New PictureBox
-        AppState.StatusPanels(AppState.FriendCount).Controls.Add(AppState.StatusIcons(AppState.FriendCount))
+        ReDim Preserve AppState.DeleteIcons(AppState.FriendCount) : AppState.DeleteIcons(AppState.FriendCount) = New PictureBox
+        AppState.ActionPanels(AppState.FriendCount).Controls.Add(AppState.DeleteIcons(AppState.FriendCount))
 
-        AppState.StatusIcons(AppState.FriendCount).Width = 20 : AppState.StatusIcons(AppState.FriendCount).Height = 20
-        AppState.StatusIcons(AppState.FriendCount).Left = 89 : AppState.StatusIcons(AppState.FriendCount).Top = -1
-        AppState.StatusIcons(AppState.FriendCount).Name = "" & as_value
-        AppState.StatusIcons(AppState.FriendCount).Image = PicDelFriend.Image : AppState.StatusIcons(AppState.FriendCount).Tag = as_value
-        AppState.StatusIcons(AppState.FriendCount).Visible = True : AppState.StatusIcons(AppState.FriendCount).BringToFront()
-        AddHandler AppState.StatusIcons(AppState.FriendCount).Click, AddressOf RemoveFriend_Click
+        AppState.DeleteIcons(AppState.FriendCount).Width = 20 : AppState.DeleteIcons(AppState.FriendCount).Height = 20
+        AppState.DeleteIcons(AppState.FriendCount).Left = 89 : AppState.DeleteIcons(AppState.FriendCount).Top = -1
+        AppState.DeleteIcons(AppState.FriendCount).Name = "" & as_value
+        AppState.DeleteIcons(AppState.FriendCount).Image = PicDelFriend.Image : AppState.DeleteIcons(AppState.FriendCount).Tag = as_value
+        AppState.DeleteIcons(AppState.FriendCount).Visible = True : AppState.DeleteIcons(AppState.FriendCount).BringToFront()
+        AddHandler AppState.DeleteIcons(AppState.FriendCount).Click, AddressOf RemoveFriend_Click
 
-        AddHandler AppState.StatusIcons(AppState.FriendCount).MouseDown, AddressOf ShowDelFriendDownImage
-        AddHandler AppState.StatusIcons(AppState.FriendCount).MouseUp, AddressOf ShowDelFriendImage
+        AddHandler AppState.DeleteIcons(AppState.FriendCount).MouseDown, AddressOf ShowDelFriendDownImage
+        AddHandler AppState.DeleteIcons(AppState.FriendCount).MouseUp, AddressOf ShowDelFriendImage
 
-        ReDim Preserve AppState.BusyIcons(AppState.FriendCount) : AppState.BusyIcons(AppState.FriendCount) = New PictureBox
-        AppState.StatusPanels(AppState.FriendCount).Controls.Add(AppState.BusyIcons(AppState.FriendCount))
+        ReDim Preserve AppState.UploadIcons(AppState.FriendCount) : AppState.UploadIcons(AppState.FriendCount) = New PictureBox
+        AppState.ActionPanels(AppState.FriendCount).Controls.Add(AppState.UploadIcons(AppState.FriendCount))
 
-        AppState.BusyIcons(AppState.FriendCount).Width = 20 : AppState.BusyIcons(AppState.FriendCount).Height = 20
-        AppState.BusyIcons(AppState.FriendCount).Left = 35 : AppState.BusyIcons(AppState.FriendCount).Top = 0
-        AppState.BusyIcons(AppState.FriendCount).Name = "" & as_value
-        AppState.BusyIcons(AppState.FriendCount).Image = PicUploadDef.Image : AppState.BusyIcons(AppState.FriendCount).Tag = as_value
-        AppState.BusyIcons(AppState.FriendCount).Visible = True : AppState.BusyIcons(AppState.FriendCount).BringToFront()
-        AddHandler AppState.BusyIcons(AppState.FriendCount).Click, AddressOf SendFile_Click
-        AddHandler AppState.BusyIcons(AppState.FriendCount).MouseDown, AddressOf ShowUploadDownImage
-        AddHandler AppState.BusyIcons(AppState.FriendCount).MouseUp, AddressOf ShowUploadImage
+        AppState.UploadIcons(AppState.FriendCount).Width = 20 : AppState.UploadIcons(AppState.FriendCount).Height = 20
+        AppState.UploadIcons(AppState.FriendCount).Left = 35 : AppState.UploadIcons(AppState.FriendCount).Top = 0
+        AppState.UploadIcons(AppState.FriendCount).Name = "" & as_value
+        AppState.UploadIcons(AppState.FriendCount).Image = PicUploadDef.Image : AppState.UploadIcons(AppState.FriendCount).Tag = as_value
+        AppState.UploadIcons(AppState.FriendCount).Visible = True : AppState.UploadIcons(AppState.FriendCount).BringToFront()
+        AddHandler AppState.UploadIcons(AppState.FriendCount).Click, AddressOf SendFile_Click
+        AddHandler AppState.UploadIcons(AppState.FriendCount).MouseDown, AddressOf ShowUploadDownImage
+        AddHandler AppState.UploadIcons(AppState.FriendCount).MouseUp, AddressOf ShowUploadImage
 
         LblStatus.BringToFront()
 
     End Sub
 
-    Public Sub AddFriendGroupHeader(ByVal as_value As String, ByVal as_Isoffline As Boolean, ByVal as_addFiletitle As Boolean, Optional ByVal pcontador As Integer = 0, Optional ByVal as_msnid As Boolean = False, Optional ByVal as_skype As Boolean = False)
+    Public Sub AddFriendGroupHeader(ByVal as_value As String, ByVal as_Isoffline As Boolean, ByVal as_addFiletitle As Boolean, Optional ByVal pcontador As Integer = 0, Optional ByVal as_online As Boolean = False, Optional ByVal as_skype As Boolean = False)
 
         Dim a As Integer = 0
         Dim areaView As Integer = 0 : Dim ends As Boolean = False : Dim alto1 As Integer = txtDisplay.Top
@@ -435,10 +435,10 @@ Partial Public Class ChatForm
                         If AppState.FriendPanels(i).Controls(j).Name.ToString = "" & entryName Then
                             If AppState.FriendPanels(i).Controls(j).Visible Then
                                 AppState.FriendPanels(i).Controls(j).Visible = False
-                                AppState.OfflineIcons(i).Image = PicExtendOn.Image
+                                AppState.ExpandIcons(i).Image = PicExtendOn.Image
                             Else
                                 AppState.FriendPanels(i).Controls(j).Visible = True
-                                AppState.OfflineIcons(i).Image = PicExtendOff.Image
+                                AppState.ExpandIcons(i).Image = PicExtendOff.Image
                             End If
                         End If
                     Catch innerEx As Exception

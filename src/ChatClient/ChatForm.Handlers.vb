@@ -105,7 +105,6 @@ Partial Public Class ChatForm
             If MsgBoxHandler = MsgBoxResult.No Then Return
 
             Dim i As Integer = 0
-            Dim FrndXst As Boolean = False
             Try
 
                 For i = 1 To UBound(AppState.AppState.Contacts)
@@ -158,33 +157,33 @@ Partial Public Class ChatForm
 
                 If MsgBoxHandler = MsgBoxResult.No Then Return
 
-                Dim fname As String = ""
-                fname = unm
-                fname = fname.Replace(StringDecoder.Decode("KwA="), "")
-                fname = fname.Replace(StringDecoder.Decode("WwA="), "")
-                fname = fname.Replace(StringDecoder.Decode("XQA="), "")
-                fname = fname.Replace(StringDecoder.Decode("QAA="), "")
-                fname = fname.Replace(StringDecoder.Decode("CgA="), "")
-                fname = fname.Replace(StringDecoder.Decode("DQA="), "")
+                Dim recipient As String = ""
+                recipient = unm
+                recipient = recipient.Replace(StringDecoder.Decode("KwA="), "")
+                recipient = recipient.Replace(StringDecoder.Decode("WwA="), "")
+                recipient = recipient.Replace(StringDecoder.Decode("XQA="), "")
+                recipient = recipient.Replace(StringDecoder.Decode("QAA="), "")
+                recipient = recipient.Replace(StringDecoder.Decode("CgA="), "")
+                recipient = recipient.Replace(StringDecoder.Decode("DQA="), "")
 
                 Dim openF As New OpenFileDialog
                 If openF.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
                     Dim c As String = openF.FileName
                     Dim shortFs As New FileInfo(c)
-                    Dim sxname As String = c
-                    sxname = StrReverse(sxname)
-                    sxname = Mid(sxname, 1, sxname.IndexOf(StringDecoder.Decode("XAA=")))
-                    sxname = StrReverse(sxname)
+                    Dim fileName As String = c
+                    fileName = StrReverse(fileName)
+                    fileName = Mid(fileName, 1, fileName.IndexOf(StringDecoder.Decode("XAA=")))
+                    fileName = StrReverse(fileName)
                     Dim sizeB As Long = shortFs.Length
 
                     AppState.AppState.FilesToSendCount += 1
                     ReDim Preserve AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount)
                     AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount) = New FileEntry
-                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).FileName = sxname
+                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).FileName = fileName
                     AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).FullPath = c
                     AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).FileSize = CStr(sizeB)
-                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).RecipientName = fname
+                    AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).RecipientName = recipient
                     AppState.AppState.FilesToSend(AppState.AppState.FilesToSendCount).SendRequest = True
 
                 End If
@@ -271,14 +270,14 @@ Partial Public Class ChatForm
     End Sub
 
 
-    Private Sub MenuItemPls1(ByVal un As String, Optional ByVal iscnx As Boolean = True)
-        Dim d1 As MenuItem = New MenuItem
-        d1.Text = un
-        d1.Enabled = iscnx
+    Private Sub AddPrivateTabMenuItem(ByVal tabName As String, Optional ByVal enabled As Boolean = True)
+        Dim item As MenuItem = New MenuItem
+        item.Text = tabName
+        item.Enabled = enabled
 
-        MenuItem11.MenuItems.Add(d1)
+        MenuItem11.MenuItems.Add(item)
         MenuItem11.Enabled = True
-        AddHandler d1.Click, AddressOf ClosePrivateTab_Click
+        AddHandler item.Click, AddressOf ClosePrivateTab_Click
     End Sub
 
 
@@ -286,24 +285,24 @@ Partial Public Class ChatForm
         Dim clicked As MenuItem = CType(sender, MenuItem)
 
         Dim i As Integer = 0
-        _pictureCount += 1
+        _closedTabCount += 1
         For i = 1 To (TabC.TabPages.Count - 1)
             If TabC.TabPages(i).Text = clicked.Text Then
-                TabC.TabPages(i).Name = StringDecoder.Decode("") & TabC.TabPages(i).Name & _pictureCount
-                TabC.TabPages(i).Text = StringDecoder.Decode("") & TabC.TabPages(i).Text & _pictureCount
+                TabC.TabPages(i).Name = StringDecoder.Decode("") & TabC.TabPages(i).Name & _closedTabCount
+                TabC.TabPages(i).Text = StringDecoder.Decode("") & TabC.TabPages(i).Text & _closedTabCount
 
                 Dim ivx As Integer = 0
 
                 For ivx = 1 To UBound(Me._chatLabels)
                     If Me._chatLabels(ivx).Tag.ToString.ToLower = clicked.Text.ToLower Then
-                        Me._chatLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _pictureCount
+                        Me._chatLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _closedTabCount
                         Me._chatLabels(ivx).Dispose()
                     End If
                 Next
 
                 For ivx = 1 To UBound(Me._chatPanels)
                     If Me._chatPanels(ivx).Name.ToLower = clicked.Text.ToLower Then
-                        Me._chatPanels(ivx).Name = StringDecoder.Decode("") & Me._chatPanels(ivx).Name & _pictureCount
+                        Me._chatPanels(ivx).Name = StringDecoder.Decode("") & Me._chatPanels(ivx).Name & _closedTabCount
                         Me._chatPanels(ivx).Dispose()
                         Exit For
                     End If
@@ -322,42 +321,42 @@ Partial Public Class ChatForm
     End Sub
 
 
-    Private Sub MenuItemPls(ByVal un As String, Optional ByVal iscnx As Boolean = True)
-        Dim d1 As MenuItem = New MenuItem
-        d1.Text = un
-        d1.Enabled = iscnx
+    Private Sub AddChannelTabMenuItem(ByVal tabName As String, Optional ByVal enabled As Boolean = True)
+        Dim item As MenuItem = New MenuItem
+        item.Text = tabName
+        item.Enabled = enabled
 
-        MenuItem9.MenuItems.Add(d1)
+        MenuItem9.MenuItems.Add(item)
         MenuItem9.Enabled = True
-        AddHandler d1.Click, AddressOf LeaveChannel_Click
+        AddHandler item.Click, AddressOf LeaveChannel_Click
     End Sub
 
     Private Sub LeaveChannel_Click(ByVal sender As Object, ByVal e As EventArgs)
 
-        Dim Slc As MenuItem = CType(sender, MenuItem)
-        DisplayServerLine(StringDecoder.Decode("UABBAFIAVAAgAA==") & Slc.Text, "", "")
+        Dim clicked As MenuItem = CType(sender, MenuItem)
+        DisplayServerLine(StringDecoder.Decode("UABBAFIAVAAgAA==") & clicked.Text, "", "")
 
         Dim i As Integer = 0
-        _pictureCount = _pictureCount + 1
+        _closedTabCount = _closedTabCount + 1
 
         Try
 
             For i = 1 To (TabC.TabPages.Count - 1)
 
-                If TabC.TabPages(i).Text = Slc.Text Then
-                    TabC.TabPages(i).Name = StringDecoder.Decode("") & TabC.TabPages(i).Name & _pictureCount
-                    TabC.TabPages(i).Text = StringDecoder.Decode("") & TabC.TabPages(i).Text & _pictureCount
+                If TabC.TabPages(i).Text = clicked.Text Then
+                    TabC.TabPages(i).Name = StringDecoder.Decode("") & TabC.TabPages(i).Name & _closedTabCount
+                    TabC.TabPages(i).Text = StringDecoder.Decode("") & TabC.TabPages(i).Text & _closedTabCount
                     Dim ivx As Integer = 0
                     For ivx = 1 To UBound(Me._chatLabels)
-                        If Me._chatLabels(ivx).Tag.ToString.ToLower = Slc.Text.ToLower Then
-                            Me._chatLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _pictureCount
+                        If Me._chatLabels(ivx).Tag.ToString.ToLower = clicked.Text.ToLower Then
+                            Me._chatLabels(ivx).Tag = StringDecoder.Decode("") & TabC.TabPages(i).Name & _closedTabCount
                             Me._chatLabels(ivx).Dispose()
                         End If
                     Next
 
                     For ivx = 1 To UBound(Me._chatPanels)
-                        If Me._chatPanels(ivx).Name.ToLower = Slc.Text.ToLower Then
-                            Me._chatPanels(ivx).Name = StringDecoder.Decode("") & Me._chatPanels(ivx).Name & _pictureCount
+                        If Me._chatPanels(ivx).Name.ToLower = clicked.Text.ToLower Then
+                            Me._chatPanels(ivx).Name = StringDecoder.Decode("") & Me._chatPanels(ivx).Name & _closedTabCount
                             Me._chatPanels(ivx).Dispose()
                             Exit For
                         End If
@@ -371,20 +370,20 @@ Partial Public Class ChatForm
             Next
 
             If MenuItem9.MenuItems.Count < 2 Then MenuItem9.Enabled = False
-            MenuItem9.MenuItems.Remove(Slc)
+            MenuItem9.MenuItems.Remove(clicked)
 
-            RemoveHandler Slc.Click, AddressOf LeaveChannel_Click
-            Slc = Nothing
+            RemoveHandler clicked.Click, AddressOf LeaveChannel_Click
+            clicked = Nothing
         Catch ex As Exception
 
         End Try
     End Sub
 
     Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
-        Dim mnu5 As String = ""
-        mnu5 = TabC.TabPages(TabC.SelectedIndex).Name
-        _isBusy = True
-        DisplayServerLine(StringDecoder.Decode("TgBBAE0ARQBTACAA") & mnu5, "", "")
+        Dim tabName As String = ""
+        tabName = TabC.TabPages(TabC.SelectedIndex).Name
+        _namesPending = True
+        DisplayServerLine(StringDecoder.Decode("TgBBAE0ARQBTACAA") & tabName, "", "")
     End Sub
 
     Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
@@ -512,21 +511,21 @@ Partial Public Class ChatForm
             If AppState.AppState.FilesReceivedCount > 0 Then
                 For d4 = 1 To UBound(AppState.AppState.FilesReceived)
 
-                    Dim SentBytes As Long = 0
-                    Dim FileSisz As Long = 0
-                    Dim ValueProg As Long = 0
-                    SentBytes = AppState.AppState.FilesReceived(d4).TransferredBytes
-                    FileSisz = CType(AppState.AppState.FilesReceived(d4).FileSize, Long)
-                    If FileSisz > 0 Then ValueProg = (SentBytes / FileSisz) * 100 Else ValueProg = 100
+                    Dim receivedBytes As Long = 0
+                    Dim fileSize As Long = 0
+                    Dim percent As Long = 0
+                    receivedBytes = AppState.AppState.FilesReceived(d4).TransferredBytes
+                    fileSize = CType(AppState.AppState.FilesReceived(d4).FileSize, Long)
+                    If fileSize > 0 Then percent = (receivedBytes / fileSize) * 100 Else percent = 100
 
-                    If ValueProg >= 100 Then
+                    If percent >= 100 Then
                         _completedLinks(d4).Tag = AppState.AppState.FilesReceived(d4).SavedPath
                         Me._completedLinks(d4).Visible = True
                         Me._completedLinks(d4).BringToFront()
                     Else
-                        _dccPercentLabels(d4).Text = ValueProg.ToString & StringDecoder.Decode("JQA=")
+                        _dccPercentLabels(d4).Text = percent.ToString & StringDecoder.Decode("JQA=")
                     End If
-                    _dccProgressBars(d4).Value = ValueProg
+                    _dccProgressBars(d4).Value = percent
 
                 Next
             End If
@@ -543,12 +542,12 @@ Partial Public Class ChatForm
 
 
                         AppState.AppState.FilesToSend(d4).RequestSent = False
-                        Dim a1 As String = ""
-                        a1 = StringDecoder.Decode("UABSAEkAVgBNAFMARwAgAA==") & AppState.AppState.FilesToSend(d4).RecipientName & StringDecoder.Decode("IAA6AAEARABDAEMAIABTAEUATgBEACAA") + _
+                        Dim offer As String = ""
+                        offer = StringDecoder.Decode("UABSAEkAVgBNAFMARwAgAA==") & AppState.AppState.FilesToSend(d4).RecipientName & StringDecoder.Decode("IAA6AAEARABDAEMAIABTAEUATgBEACAA") + _
                         AppState.AppState.FilesToSend(d4).FileName & StringDecoder.Decode("IAA=") _
                         & AppState.AppState.AddressToNumber(AppState.AppState.FilesToSend(d4).LocalAddress) & StringDecoder.Decode("IAA=") & AppState.AppState.FilesToSend(d4).Port & _
                         StringDecoder.Decode("IAA=") & AppState.AppState.FilesToSend(d4).FileSize & StringDecoder.Decode("AQA=")
-                        DisplayServerLine(a1, "", "")
+                        DisplayServerLine(offer, "", "")
 
                         AddMessageEntry(AppState.AppState.FilesToSend(d4).RecipientName, AppState.AppState.FilesToSend(d4).FileName)
 
@@ -563,15 +562,15 @@ Partial Public Class ChatForm
 
                 For d4 = 1 To UBound(AppState.AppState.FilesToSend)
 
-                    Dim rculd As Long = 0
-                    Dim scxv As Long = 0
-                    Dim vlnotr As Long = 0
+                    Dim sentBytes As Long = 0
+                    Dim fileSize As Long = 0
+                    Dim percent As Long = 0
 
-                    rculd = AppState.AppState.FilesToSend(d4).SentBytes
-                    scxv = CType(AppState.AppState.FilesToSend(d4).FileSize, Long)
-                    If scxv > 0 Then vlnotr = (rculd / scxv) * 100 Else vlnotr = 100
-                    _entryTitleLabels(d4).Text = vlnotr.ToString & StringDecoder.Decode("JQA=")
-                    _entryProgressBars(d4).Value = vlnotr
+                    sentBytes = AppState.AppState.FilesToSend(d4).SentBytes
+                    fileSize = CType(AppState.AppState.FilesToSend(d4).FileSize, Long)
+                    If fileSize > 0 Then percent = (sentBytes / fileSize) * 100 Else percent = 100
+                    _entryTitleLabels(d4).Text = percent.ToString & StringDecoder.Decode("JQA=")
+                    _entryProgressBars(d4).Value = percent
 
                 Next
 
@@ -587,17 +586,17 @@ Partial Public Class ChatForm
 
     Private Sub MenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem10.Click
 
-        Dim styls As New IrcOptions.OptionsForm()
-        styls.Show()
+        Dim options As New IrcOptions.OptionsForm()
+        options.Show()
 
     End Sub
 
     Private Sub TabC_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TabC.SelectedIndexChanged
-        Dim mnu5 As String
+        Dim tabName As String
         Try
-            mnu5 = TabC.TabPages(TabC.SelectedIndex).Name
+            tabName = TabC.TabPages(TabC.SelectedIndex).Name
 
-            Select Case mnu5
+            Select Case tabName
                 Case StringDecoder.Decode("UwBlAHIAdgBFAEUAQQAxADMANgA2ADcAOAA4ADEANAA=")
                     MenuItem5.Enabled = False
                     MenuItem3.Enabled = False
@@ -620,7 +619,7 @@ Partial Public Class ChatForm
                     Exit Try
             End Select
 
-            Select Case mnu5.IndexOf(StringDecoder.Decode(""))
+            Select Case tabName.IndexOf(StringDecoder.Decode(""))
                 Case Is > 0
                     MenuItem5.Enabled = False
                     MenuItem3.Enabled = False
@@ -630,9 +629,9 @@ Partial Public Class ChatForm
             If _isConnected = True Then
                 MenuItem5.Enabled = True : MenuItem3.Enabled = True
 
-                If mnu5.StartsWith(StringDecoder.Decode("IwA=")) Then
+                If tabName.StartsWith(StringDecoder.Decode("IwA=")) Then
                     MenuItem5.Enabled = True
-                    MenuItem5.Text = StringDecoder.Decode("TABpAHMAdAAgAA==") & mnu5 & StringDecoder.Decode("IABVAHMAZQByAHMA")
+                    MenuItem5.Text = StringDecoder.Decode("TABpAHMAdAAgAA==") & tabName & StringDecoder.Decode("IABVAHMAZQByAHMA")
                 Else
                     MenuItem5.Enabled = False
                     MenuItem5.Text = StringDecoder.Decode("")
@@ -649,7 +648,7 @@ Partial Public Class ChatForm
     Private Sub TimerWatchUsers_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerWatchUsers.Tick
 
         If AppState.AppState.WatchStatus = StringDecoder.Decode("SQBTAE8ATgA=") Then
-            Me.TimerWatchUsers.Interval = CType(15000, Integer)
+            Me.TimerWatchUsers.Interval = 15000
             SendLine(AppState.AppState.ContactsCommand())
         Else
             AppState.AppState.RefreshContacts()
@@ -660,18 +659,18 @@ Partial Public Class ChatForm
     End Sub
 
     Private Sub MenuItem13_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem13.Click
-        Dim ncn As String = ""
-        ncn = MenuItem13.Text.Replace(StringDecoder.Decode("VABhAGwAawAgAHQAbwAgAA=="), "")
-        ncn = ncn.Replace(StringDecoder.Decode("KwA="), "")
-        ncn = ncn.Replace(StringDecoder.Decode("WwA="), "")
-        ncn = ncn.Replace(StringDecoder.Decode("XQA="), "")
-        ncn = ncn.Replace(StringDecoder.Decode("QAA="), "")
-        ncn = ncn.Replace(StringDecoder.Decode("CgA="), "")
-        ncn = ncn.Replace(StringDecoder.Decode("DQA="), "")
+        Dim nick As String = ""
+        nick = MenuItem13.Text.Replace(StringDecoder.Decode("VABhAGwAawAgAHQAbwAgAA=="), "")
+        nick = nick.Replace(StringDecoder.Decode("KwA="), "")
+        nick = nick.Replace(StringDecoder.Decode("WwA="), "")
+        nick = nick.Replace(StringDecoder.Decode("XQA="), "")
+        nick = nick.Replace(StringDecoder.Decode("QAA="), "")
+        nick = nick.Replace(StringDecoder.Decode("CgA="), "")
+        nick = nick.Replace(StringDecoder.Decode("DQA="), "")
 
-        If ncn.Trim.Length > 1 Then
+        If nick.Trim.Length > 1 Then
 
-            AddChannelTab(ncn, True)
+            AddChannelTab(nick, True)
         End If
 
 

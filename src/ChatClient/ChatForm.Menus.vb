@@ -4,29 +4,29 @@ Partial Public Class ChatForm
 
     Private Sub AddFileToSend(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem14.Click
         Dim tmpSourceFile As String = ""
-        Dim tStr As String = MenuItem14.Text.Replace(StringDecoder.Decode("UwBlAG4AZAAgAEYAaQBsAGUAIAB0AG8AIAA="), "")
-        tStr = tStr.Replace(StringDecoder.Decode("KwA="), "")
-        tStr = tStr.Replace(StringDecoder.Decode("WwA="), "")
-        tStr = tStr.Replace(StringDecoder.Decode("XQA="), "")
-        tStr = tStr.Replace(StringDecoder.Decode("QAA="), "")
-        tStr = tStr.Replace(StringDecoder.Decode("CgA="), "")
-        tStr = tStr.Replace(StringDecoder.Decode("DQA="), "")
+        Dim recipient As String = MenuItem14.Text.Replace(StringDecoder.Decode("UwBlAG4AZAAgAEYAaQBsAGUAIAB0AG8AIAA="), "")
+        recipient = recipient.Replace(StringDecoder.Decode("KwA="), "")
+        recipient = recipient.Replace(StringDecoder.Decode("WwA="), "")
+        recipient = recipient.Replace(StringDecoder.Decode("XQA="), "")
+        recipient = recipient.Replace(StringDecoder.Decode("QAA="), "")
+        recipient = recipient.Replace(StringDecoder.Decode("CgA="), "")
+        recipient = recipient.Replace(StringDecoder.Decode("DQA="), "")
         Dim ofd As New System.Windows.Forms.OpenFileDialog
         If ofd.ShowDialog = Windows.Forms.DialogResult.OK Then
             tmpSourceFile = ofd.FileName
-            Dim sFileStr As String = tmpSourceFile
-            sFileStr = StrReverse(sFileStr)
-            sFileStr = Mid(sFileStr, 1, sFileStr.IndexOf(StringDecoder.Decode("XAA=")))
-            sFileStr = StrReverse(sFileStr)
+            Dim fileName As String = tmpSourceFile
+            fileName = StrReverse(fileName)
+            fileName = Mid(fileName, 1, fileName.IndexOf(StringDecoder.Decode("XAA=")))
+            fileName = StrReverse(fileName)
             Dim fi As New System.IO.FileInfo(tmpSourceFile)
             Dim fSize As Long = fi.Length
             AppState.FilesToSendCount += 1
             ReDim Preserve AppState.FilesToSend(AppState.FilesToSendCount)
             AppState.FilesToSend(AppState.FilesToSendCount) = New FileEntry
-            AppState.FilesToSend(AppState.FilesToSendCount).fileName = sFileStr
+            AppState.FilesToSend(AppState.FilesToSendCount).FileName = fileName
             AppState.FilesToSend(AppState.FilesToSendCount).FullPath = tmpSourceFile
-            AppState.FilesToSend(AppState.FilesToSendCount).fileSize = fSize
-            AppState.FilesToSend(AppState.FilesToSendCount).RecipientName = tStr
+            AppState.FilesToSend(AppState.FilesToSendCount).FileSize = fSize
+            AppState.FilesToSend(AppState.FilesToSendCount).RecipientName = recipient
             AppState.FilesToSend(AppState.FilesToSendCount).SendRequest = True
         End If
         ofd.Dispose()
@@ -34,8 +34,8 @@ Partial Public Class ChatForm
     Private Sub HandleFriendMenuClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         Dim tFName As String
         If MenuItem16.Text.StartsWith(StringDecoder.Decode("QQBkAGQA")) Then
-            Dim itf As Integer = UBound(AppState.Contacts) + 1
-            ReDim Preserve AppState.Contacts(itf)
+            Dim index As Integer = UBound(AppState.Contacts) + 1
+            ReDim Preserve AppState.Contacts(index)
             tFName = MenuItem16.Text.Replace(StringDecoder.Decode("QQBkAGQAIAA="), "").Replace(StringDecoder.Decode("IAB0AG8AIABGAHIAaQBlAG4AZABzAA=="), "")
             tFName = tFName.Replace(StringDecoder.Decode("KwA="), "")
             tFName = tFName.Replace(StringDecoder.Decode("WwA="), "")
@@ -43,14 +43,14 @@ Partial Public Class ChatForm
             tFName = tFName.Replace(StringDecoder.Decode("QAA="), "")
             tFName = tFName.Replace(StringDecoder.Decode("CgA="), "")
             tFName = tFName.Replace(StringDecoder.Decode("DQA="), "")
-            AppState.Contacts(itf).UserName = tFName
+            AppState.Contacts(index).UserName = tFName
             MenuItem16.Text = StringDecoder.Decode("UgBlAG0AbwB2AGUAIAA=") + tFName + StringDecoder.Decode("IABmAHIAbwBtACAARgByAGkAZQBuAGQAcwA=")
 
 
             AppState.RebuildFriends()
             DisplayServerLine(AppState.ContactsCommand(), "", "")
         Else
-            Dim ubou As Integer
+            Dim i As Integer
             Dim tFriend As String = ""
             tFriend = MenuItem16.Text.Replace(StringDecoder.Decode("UgBlAG0AbwB2AGUAIAA="), "").Replace(StringDecoder.Decode("IABmAHIAbwBtACAARgByAGkAZQBuAGQAcwA="), "")
             tFriend = tFriend.Replace(StringDecoder.Decode("KwA="), "")
@@ -60,13 +60,12 @@ Partial Public Class ChatForm
             tFriend = tFriend.Replace(StringDecoder.Decode("CgA="), "")
             tFriend = tFriend.Replace(StringDecoder.Decode("DQA="), "")
 
-            ubou = 0
+            i = 0
 
-            Dim tFound As Boolean = False
             Try
-                For ubou = 1 To UBound(AppState.Contacts)
-                    If AppState.Contacts(ubou).UserName = tFriend Then
-                        AppState.Contacts(ubou).IsDeleted = True
+                For i = 1 To UBound(AppState.Contacts)
+                    If AppState.Contacts(i).UserName = tFriend Then
+                        AppState.Contacts(i).IsDeleted = True
                         Exit For
                     End If
                 Next
@@ -80,19 +79,19 @@ Partial Public Class ChatForm
     End Sub
 
     Private Sub LayoutControls()
-        Dim rPos As Integer
+        Dim keyboardHeight As Integer
         Dim i As Integer
-        rPos = 0
+        keyboardHeight = 0
         Try
             If InputKeyboard.Enabled Then
-                rPos = InputKeyboard.Bounds.Height
+                keyboardHeight = InputKeyboard.Bounds.Height
             Else
-                rPos = 0
+                keyboardHeight = 0
             End If
             TabC.Top = 0
             TabC.Left = 0
             TabC.Width = Me.ClientRectangle.Width
-            TabC.Height = (Me.ClientRectangle.Height - (TxtSend.Height + 2) - rPos)
+            TabC.Height = (Me.ClientRectangle.Height - (TxtSend.Height + 2) - keyboardHeight)
             txtDisplay.Left = 0
             txtDisplay.Top = 0
 
@@ -126,16 +125,16 @@ Partial Public Class ChatForm
             LblStatus.Left = txtDisplay.Width - (LblStatus.Width + 25)
         Catch myex As Exception : End Try
     End Sub
-    Private Sub OnFormResize(ByVal sender As Object, ByVal e As System.EventArgs) Handles InputKeyboard.EnabledChanged
+    Private Sub OnKeyboardChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles InputKeyboard.EnabledChanged
         LayoutControls()
     End Sub
-    Private Sub OnOpenSettingsForm(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
-        Dim showSettings As New RoomSearchForm
-        showSettings.Show()
+    Private Sub OnOpenRoomSearch(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
+        Dim roomSearch As New RoomSearchForm
+        roomSearch.Show()
     End Sub
 
     Private Sub UpdateMenuState(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem1.Popup
-        Dim TabCount As Integer = 0
+        Dim index As Integer = 0
         Dim i As Integer = 0
         Dim IsFound As Boolean = False
         i = 0
@@ -149,9 +148,9 @@ Partial Public Class ChatForm
 
         Catch ex As Exception
         End Try
-        For TabCount = LBound(AppState.oClients) To UBound(AppState.oClients)
+        For index = LBound(AppState.oClients) To UBound(AppState.oClients)
             Try
-                If AppState.oClients(TabCount).oID = TabC.TabPages(i).Text Then
+                If AppState.oClients(index).oID = TabC.TabPages(i).Text Then
                     IsFound = True
                     Exit For
                 End If
@@ -184,16 +183,16 @@ Partial Public Class ChatForm
     Private Sub OnSpinnerTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles inComingOfflineMessage.Tick
         Try
             If PicnewMessage.Tag = "" Then
-                If _lastWidth = 0 Then _lastWidth = 1
-                _lastHeight += _lastWidth
-                If _lastHeight > UBound(_animationFrames) Then
-                    _lastHeight = UBound(_animationFrames)
-                    _lastWidth = -1
-                ElseIf _lastHeight < 0 Then
-                    _lastHeight = 0
-                    _lastWidth = 1
+                If _frameStep = 0 Then _frameStep = 1
+                _frameIndex += _frameStep
+                If _frameIndex > UBound(_animationFrames) Then
+                    _frameIndex = UBound(_animationFrames)
+                    _frameStep = -1
+                ElseIf _frameIndex < 0 Then
+                    _frameIndex = 0
+                    _frameStep = 1
                 End If
-                PicnewMessage.Image = _animationFrames(_lastHeight).Image
+                PicnewMessage.Image = _animationFrames(_frameIndex).Image
                 Application.DoEvents()
             End If
         Catch ex As Exception
@@ -214,10 +213,10 @@ Partial Public Class ChatForm
     Public Sub ShowChatNotification(ByVal NickName As String, ByVal Msg As String)
         If Me.Visible = False Then
             Dim f As New App.Notifications.NotificationBuilder
-            f.Value = NickName
-            f.Name = Msg
+            f.Sender = NickName
+            f.Message = Msg
             f.Caption = NickName & StringDecoder.Decode("IABpAHMAIAA=") + Msg
-            f.Url = AppState.TmpGetUserString() & ""
+            f.Url = AppState.CurrentNick() & ""
             f.Show = True
         End If
     End Sub
@@ -225,11 +224,11 @@ Partial Public Class ChatForm
         Me.Visible = False
         Dim hWnd As IntPtr
         hWnd = LoadIcon(GetModuleHandle(Nothing), StringDecoder.Decode("IwAzADIANQAxADIA"))
-        AppState.NSO.AddIcon(hWnd)
+        AppState.Tray.AddIcon(hWnd)
     End Sub
     Public Sub OnRestoreWindow(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.Visible = True
-        AppState.NSO.RemoveIcon()
+        AppState.Tray.RemoveIcon()
     End Sub
 
 End Class

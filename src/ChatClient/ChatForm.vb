@@ -52,7 +52,7 @@ Partial Public Class ChatForm
     Friend WithEvents MenuItem8 As MenuItem
     Friend WithEvents MenuItem7 As MenuItem
     Friend WithEvents TabC As TabControl
-    Friend WithEvents ServEEA136678814 As TabPage
+    Friend WithEvents ServerTab As TabPage
     Friend WithEvents MenuItem9 As MenuItem
     Friend WithEvents MenuItem11 As MenuItem
     Friend WithEvents txtDisplay As Panel
@@ -146,7 +146,7 @@ Partial Public Class ChatForm
     Dim _entryTextLabels(0) As Label
 
     Dim _currentIndex As Integer = 0
-    Public _pictureCount As Integer = 0
+    Public _closedTabCount As Integer = 0
 
     ''' <summary>
     ''' Upper bound 2 gives three slots, indexes 0 to 2.
@@ -158,9 +158,9 @@ Partial Public Class ChatForm
     ''' controls belong to the UI thread.
     ''' </summary>
     Dim _connectThread As Thread
-    Private _lastWidth As Short
-    Private _lastHeight As Short
-    Private _isBusy As Boolean = False
+    Private _frameStep As Short
+    Private _frameIndex As Short
+    Private _namesPending As Boolean = False
 #End Region
 
     ''' <summary>

@@ -11,7 +11,7 @@ Namespace IrcOptions
             ServerText.Text = AppState.AppState.VServerIP
             PortText.Text = AppState.AppState.VServerPort.ToString
             NickText.Text = AppState.AppState.VNick
-            PasswordText.Text = AppState.AppState.VPasswork
+            PasswordText.Text = AppState.AppState.VPassword
             ClassicStyleCheck.Checked = AppState.AppState.ShowClassicStyle
             RememberUserCheck.Checked = AppState.AppState.RememberUser
         End Sub

@@ -31,7 +31,7 @@ Public Class FileTests
         Using other As New Peer(Chat.Unique("taker"))
             Dim form = OpenFresh(other.Nick)
             Chat.Connect(form, Chat.Unique("giver"))
-            Assert.True(UI.WaitFor(Function() AppState.AppState.IsUserOnline(other.Nick) And AppState.AppState.VSock <> ""))
+            Assert.True(UI.WaitFor(Function() AppState.AppState.IsUserOnline(other.Nick) And AppState.AppState.VLocalIP <> ""))
             Dim data = Bytes(6000), file = Path.Combine(Path.GetTempPath, "=AAX" & other.Nick & ".bin")
             IO.File.WriteAllBytes(file, data)
             Replies.Answer(Sub(box)
@@ -41,7 +41,7 @@ Public Class FileTests
                                               End Sub)
                                Replies.Press(box, "Yes")
                            End Sub)
-            UI.Raise(AppState.AppState.BusyIcons(1), "OnClick", EventArgs.Empty)
+            UI.Raise(AppState.AppState.UploadIcons(1), "OnClick", EventArgs.Empty)
 
             Dim fields = other.WaitLine(Function(line) line.Contains(L("IAA6AAEARABDAEMAIABTAEUATgBEACAA"))).Split(
                 {L("IAA6AAEARABDAEMAIABTAEUATgBEACAA")}, StringSplitOptions.None)(1).Split({L("IAA=")}, StringSplitOptions.None)

@@ -39,10 +39,10 @@ Public Class FriendTests
             Assert.True(UI.WaitFor(Function() AppState.AppState.IsUserOnline(pal.Nick) And AppState.AppState.AllowOfflineMessages))
             Dim at = Entry(pal.Nick)
             form.TabC.SelectedTab = CType(form.FriendsPanelMain.Parent, TabPage)
-            UI.Raise(AppState.AppState.OfflineIcons(at), "OnClick", EventArgs.Empty)
-            Assert.True(AppState.AppState.StatusPanels(at).Visible)
+            UI.Raise(AppState.AppState.ExpandIcons(at), "OnClick", EventArgs.Empty)
+            Assert.True(AppState.AppState.ActionPanels(at).Visible)
 
-            UI.Raise(AppState.AppState.age(at), "OnClick", EventArgs.Empty)
+            UI.Raise(AppState.AppState.TalkIcons(at), "OnClick", EventArgs.Empty)
             Assert.Equal(pal.Nick, form.TabC.SelectedTab.Name)
 
             Dim asked As Boolean = False
@@ -50,10 +50,10 @@ Public Class FriendTests
                                asked = True
                                Replies.Press(box, "No")
                            End Sub)
-            UI.Raise(AppState.AppState.age(Entry("ghost")), "OnClick", EventArgs.Empty)
+            UI.Raise(AppState.AppState.TalkIcons(Entry("ghost")), "OnClick", EventArgs.Empty)
             Assert.True(asked And Not form.TabC.TabPages.ContainsKey("ghost"))
 
-            UI.Raise(AppState.AppState.OnlineIcons(at), "OnClick", EventArgs.Empty)
+            UI.Raise(AppState.AppState.FindIcons(at), "OnClick", EventArgs.Empty)
             Assert.True(UI.WaitFor(Function() form.TabC.SelectedIndex = 0 AndAlso
                                        UI.Texts(form.TabC.TabPages(0)).Any(Function(t) t.Contains(pal.Nick & L("IAA=") & "127.0.0.1"))))
             form.Disconnect()
@@ -64,7 +64,7 @@ Public Class FriendTests
     Public Sub RemovingAFriendAsksThenRewritesTheFileAndTheTab()
         Dim form = UI.OpenMainWindow("keep", "drop")
         Replies.Answer(Sub(box) Replies.Press(box, "Yes"))
-        UI.Raise(AppState.AppState.StatusIcons(Entry("drop")), "OnClick", EventArgs.Empty)
+        UI.Raise(AppState.AppState.DeleteIcons(Entry("drop")), "OnClick", EventArgs.Empty)
         Assert.Equal({"keep"}, File.ReadAllLines(Friends))
         Assert.Equal({"keep"}, Shown())
     End Sub

@@ -33,7 +33,7 @@ Public Class RoomTests
         form.MenuItem17.PerformClick()
         Assert.True(UI.WaitFor(Function() started))
         Assert.True(UI.WaitFor(Function() form.MenuItem17.Enabled))
-        Assert.False(AppState.AppState.vc)
+        Assert.False(AppState.AppState.RoomSearchPending)
         Return UI.Texts(form.TabC.TabPages(0))
     End Function
 
@@ -81,7 +81,7 @@ Public Class RoomTests
         Assert.Equal(L("UABsAGUAYQBzAGUAIAB1AHMAZQAgAG8AbgBsAHkAIABuAHUAbQBiAGUAcgBzACAAbwByACAAZQBtAHAAdAB5ACAAZgBpAGUAbABkAC4A"), message.Value)
         Assert.Equal("", search.TextNums.Text)
         Assert.True(search.Visible)
-        Assert.False(AppState.AppState.vc)
+        Assert.False(AppState.AppState.RoomSearchPending)
         Assert.True(form.MenuItem17.Enabled)
         search.Close()
         form.Disconnect()

@@ -4,8 +4,8 @@ Namespace App.Notifications
 
         Private _Caption As String
         Private _Url As String
-        Private _Name As String
-        Private _Value As String
+        Private _Message As String
+        Private _Sender As String
         Private _Show As Boolean
         Private Sub ShowBalloonTip(ByVal textmessage As String)
             With notification1
@@ -19,56 +19,54 @@ Namespace App.Notifications
         End Sub
         Private Sub notification1_ResponseSubmitted(ByVal sender As Object, ByVal ea As Microsoft.WindowsCE.Forms.ResponseSubmittedEventArgs) Handles notification1.ResponseSubmitted
             If ea.Response.Substring(0, 6) = TextDecoder.StringDecoder.Decode("") Then
-                Dim strLID As String() = ea.Response.Replace(TextDecoder.StringDecoder.Decode(""), "").Split("&"c)
-                strLID(0) = Mid(strLID(0), strLID(0).IndexOf(TextDecoder.StringDecoder.Decode("PQA=")) + 2, strLID(0).Length)
-                strLID(1) = Mid(strLID(1), strLID(1).IndexOf(TextDecoder.StringDecoder.Decode("PQA=")) + 2, strLID(1).Length)
+                Dim fields As String() = ea.Response.Replace(TextDecoder.StringDecoder.Decode(""), "").Split("&"c)
+                fields(0) = Mid(fields(0), fields(0).IndexOf(TextDecoder.StringDecoder.Decode("PQA=")) + 2, fields(0).Length)
+                fields(1) = Mid(fields(1), fields(1).IndexOf(TextDecoder.StringDecoder.Decode("PQA=")) + 2, fields(1).Length)
 
-                My.Forms.ChatForm.AddChannelTab(strLID(0), True)
+                My.Forms.ChatForm.AddChannelTab(fields(0), True)
                 My.Forms.ChatForm.Visible = True
-                AppState.AppState.NSO.RemoveIcon()
+                AppState.AppState.Tray.RemoveIcon()
             End If
             notification1.Visible = False
         End Sub
 
         Private Sub LoadBodyMessage()
 
-            Dim strDFF As New System.Text.StringBuilder
-            Dim strPPen As String = _Value
-            Dim strItems1 As String = _Name
+            Dim body As New System.Text.StringBuilder
 
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PABoAHQAbQBsAD4APABiAG8AZAB5AD4A"))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAB0AGEAYgBsAGUAPgA="))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAB0AHIAPgA="))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAB0AGQAIAB3AGkAZAB0AGgAPQAnADYAMAAnAD4A"))
-            strDFF.Append("" + _Url + TextDecoder.StringDecoder.Decode("JwA+ACAA"))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAZAA+AA=="))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAB0AGQAIAB3AGkAZAB0AGgAPQAnADEAMAAwACUAJwA+AA=="))
+            body.Append(TextDecoder.StringDecoder.Decode("PABoAHQAbQBsAD4APABiAG8AZAB5AD4A"))
+            body.Append(TextDecoder.StringDecoder.Decode("PAB0AGEAYgBsAGUAPgA="))
+            body.Append(TextDecoder.StringDecoder.Decode("PAB0AHIAPgA="))
+            body.Append(TextDecoder.StringDecoder.Decode("PAB0AGQAIAB3AGkAZAB0AGgAPQAnADYAMAAnAD4A"))
+            body.Append("" + _Url + TextDecoder.StringDecoder.Decode("JwA+ACAA"))
+            body.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAZAA+AA=="))
+            body.Append(TextDecoder.StringDecoder.Decode("PAB0AGQAIAB3AGkAZAB0AGgAPQAnADEAMAAwACUAJwA+AA=="))
 
-            strDFF.Append("" + strPPen + TextDecoder.StringDecoder.Decode("IABpAHMAIAA=") + strItems1 + TextDecoder.StringDecoder.Decode("PAAvAGIAPgA8AC8AZgBvAG4AdAA+AA=="))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAZAA+AA=="))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAcgA+AA=="))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAYQBiAGwAZQA+AA=="))
+            body.Append("" + _Sender + TextDecoder.StringDecoder.Decode("IABpAHMAIAA=") + _Message + TextDecoder.StringDecoder.Decode("PAAvAGIAPgA8AC8AZgBvAG4AdAA+AA=="))
+            body.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAZAA+AA=="))
+            body.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAcgA+AA=="))
+            body.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAYQBiAGwAZQA+AA=="))
 
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PABiAHIAPgA8AGYAbwByAG0AIABtAGUAdABoAG8AZAA9ACcARwBFAFQAJwAgAEEAYwB0AGkAbwBuACAAPQAgAG4AbwB0AGkAZgB5ACAAPgAgAA=="))
+            body.Append(TextDecoder.StringDecoder.Decode("PABiAHIAPgA8AGYAbwByAG0AIABtAGUAdABoAG8AZAA9ACcARwBFAFQAJwAgAEEAYwB0AGkAbwBuACAAPQAgAG4AbwB0AGkAZgB5ACAAPgAgAA=="))
 
-            strDFF.Append("" + strPPen + TextDecoder.StringDecoder.Decode("JwA+ACAA"))
-            strDFF.Append("" + strItems1 + TextDecoder.StringDecoder.Decode("JwA+ACAA"))
+            body.Append("" + _Sender + TextDecoder.StringDecoder.Decode("JwA+ACAA"))
+            body.Append("" + _Message + TextDecoder.StringDecoder.Decode("JwA+ACAA"))
 
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAB0AGEAYgBsAGUAPgA="))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAB0AHIAPgA="))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAB0AGQAIAB3AGkAZAB0AGgAPQAnADUAMAAlACUAJwA+AA=="))
-            strDFF.Append("" + strPPen + TextDecoder.StringDecoder.Decode("JwAgAD4A"))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAZAA+AA=="))
+            body.Append(TextDecoder.StringDecoder.Decode("PAB0AGEAYgBsAGUAPgA="))
+            body.Append(TextDecoder.StringDecoder.Decode("PAB0AHIAPgA="))
+            body.Append(TextDecoder.StringDecoder.Decode("PAB0AGQAIAB3AGkAZAB0AGgAPQAnADUAMAAlACUAJwA+AA=="))
+            body.Append("" + _Sender + TextDecoder.StringDecoder.Decode("JwAgAD4A"))
+            body.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAZAA+AA=="))
 
-            strDFF.Append("")
+            body.Append("")
 
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PABpAG4AcAB1AHQAIAB0AHkAcABlAD0AYgB1AHQAdABvAG4AIABuAGEAbQBlAD0AJwBjAG0AZAA6ADIAJwAgAHYAYQBsAHUAZQA9ACcARABpAHMAbQBpAHMAcwAnAD4A"))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAZAA+AA=="))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAcgA+AA=="))
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAYQBiAGwAZQA+AA=="))
+            body.Append(TextDecoder.StringDecoder.Decode("PABpAG4AcAB1AHQAIAB0AHkAcABlAD0AYgB1AHQAdABvAG4AIABuAGEAbQBlAD0AJwBjAG0AZAA6ADIAJwAgAHYAYQBsAHUAZQA9ACcARABpAHMAbQBpAHMAcwAnAD4A"))
+            body.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAZAA+AA=="))
+            body.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAcgA+AA=="))
+            body.Append(TextDecoder.StringDecoder.Decode("PAAvAHQAYQBiAGwAZQA+AA=="))
 
-            strDFF.Append(TextDecoder.StringDecoder.Decode("PAAvAGIAbwBkAHkAPgA8AC8AaAB0AG0AbAA+AA=="))
-            ShowBalloonTip(strDFF.ToString)
+            body.Append(TextDecoder.StringDecoder.Decode("PAAvAGIAbwBkAHkAPgA8AC8AaAB0AG0AbAA+AA=="))
+            ShowBalloonTip(body.ToString)
         End Sub
         Public Sub New()
             notification1 = New Microsoft.WindowsCE.Forms.Notification
@@ -89,20 +87,20 @@ Namespace App.Notifications
                 _Url = value
             End Set
         End Property
-        Public Property Name() As String
+        Public Property Message() As String
             Get
-                Return _Name
+                Return _Message
             End Get
             Set(ByVal value As String)
-                _Name = value
+                _Message = value
             End Set
         End Property
-        Public Property Value() As String
+        Public Property Sender() As String
             Get
-                Return _Value
+                Return _Sender
             End Get
             Set(ByVal value As String)
-                _Value = value
+                _Sender = value
             End Set
         End Property
         Public Property Show() As Boolean
